@@ -23,7 +23,7 @@ Partial Class FResEditor
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FResEditor))
-        Me.dgRes = New ISH.ISH_DataGridView()
+        Me.dgRes = New TORTERIO.TORTERIO_DataGridView()
         Me.cmdAdd = New System.Windows.Forms.Button()
         Me.txtName = New System.Windows.Forms.TextBox()
         Me.Label1 = New System.Windows.Forms.Label()
@@ -157,7 +157,7 @@ Partial Class FResEditor
 
     End Sub
 
-    Friend WithEvents dgRes As ISH.ISH_DataGridView
+    Friend WithEvents dgRes As TORTERIO.TORTERIO_DataGridView
     Friend WithEvents cmdAdd As System.Windows.Forms.Button
     Friend WithEvents txtName As System.Windows.Forms.TextBox
     Friend WithEvents Label1 As System.Windows.Forms.Label

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports ISH.BLL.Documents
+Imports TORTERIO.BLL.Documents
 
 Public Class FResEditor
     Private m_dt As New DataTable

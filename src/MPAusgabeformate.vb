@@ -21,6 +21,7 @@ End Enum
 Public Enum VerticalTextAlignEnum
     Normal = 0
     Zentriert = 1
+    Unten = 2
 End Enum
 Public Enum GrossKleinBuchstaben
     Normal = 0

@@ -476,7 +476,7 @@ Public Class SerienDruckDokument
 
                                     ' Empty text draws nothing, not even its background.
                                     If text <> String.Empty Then
-                                        If Elem.GrossKleinBuchstaben <> GrossKleinBuchstaben.Original Then
+                                        If Elem.GrossKleinBuchstaben <> GrossKleinBuchstaben.Normal Then
                                             If Elem.GrossKleinBuchstaben = GrossKleinBuchstaben.ALLES_GROSS Then
                                                 text = text.ToString.ToUpper
                                             ElseIf Elem.GrossKleinBuchstaben = GrossKleinBuchstaben.alles_klein Then
@@ -641,7 +641,7 @@ Public Class SerienDruckDokument
         Dim measuredSize As Drawing.SizeF = MeasureTextLines(tfullLines, tfont, g, tElem.ParagraphScale)
 
         Select Case tElem.VerticalTextAlign
-            Case VerticalTextAlignEnum.Oben
+            Case VerticalTextAlignEnum.Normal
 
             Case VerticalTextAlignEnum.Zentriert
                 ' Centres the whole block on yPos using the summed line heights.
@@ -698,7 +698,7 @@ Public Class SerienDruckDokument
         Dim measuredSize As Drawing.SizeF = MeasureTextLinesNTR(tfullLines, tfont, ntr, tElem.ParagraphScale, tElem.FontKerning)
 
         Select Case tElem.VerticalTextAlign
-            Case VerticalTextAlignEnum.Oben
+            Case VerticalTextAlignEnum.Normal
 
             Case VerticalTextAlignEnum.Zentriert
                 yoffset -= measuredSize.Height / 2
@@ -817,7 +817,7 @@ Public Class SerienDruckDokument
                 ' The case rule of the dependent element, not of the dependency, is applied to
                 ' the dependency's text before measuring, so the offset fits the text as this
                 ' element would print it.
-                If tElem.GrossKleinBuchstaben <> GrossKleinBuchstaben.Original Then
+                If tElem.GrossKleinBuchstaben <> GrossKleinBuchstaben.Normal Then
                     If tElem.GrossKleinBuchstaben = GrossKleinBuchstaben.ALLES_GROSS Then
                         depText = depText.ToString.ToUpper
                     ElseIf tElem.GrossKleinBuchstaben = GrossKleinBuchstaben.alles_klein Then

@@ -1,9 +1,9 @@
-Imports LROOESecure
-Imports ISH
-Imports ISH.BLL
-Imports ISH.BLL.Common
-Imports ISH.XMLStructure
-Imports ISH.PlugInLib
+Imports TORTERIO.BLL.DRARALIO
+Imports TORTERIO
+Imports TORTERIO.BLL
+Imports TORTERIO.BLL.Common
+Imports TORTERIO.XMLStructure
+Imports TORTERIO.PlugInLib
 
 Partial Public Class TSAusgabe
     Inherits System.Windows.Forms.UserControl
@@ -21,8 +21,8 @@ Partial Public Class TSAusgabe
 
 
 
-    Public Sub New(ByVal seriendruck As SerienDruckDokument, ByVal DataSource As ISHDataSource, _
-                   ByVal SecPol As LROOESecurityPolicy, ByVal pluginManager As PlugInManager)
+    Public Sub New(ByVal seriendruck As SerienDruckDokument, ByVal DataSource As TORTERIODataSource, _
+                   ByVal SecPol As DRARALIOSecurityPolicy, ByVal pluginManager As PlugInManager)
         MyBase.New()
 
         'Dieser Aufruf ist für den Designer erforderlich.
@@ -97,10 +97,10 @@ Partial Public Class TSAusgabe
     End Sub
 
     Private Sub CheckRights()
-        m_SecPolicyBelegung = LROOESecurityProvider.GetInheritedSecPolicy(ProvidedNameBelegung)
-        m_SecPolicyBelegungBest = LROOESecurityProvider.GetInheritedSecPolicy(ProvNameBelegungBestand)
-        m_SecPolicyBelegungPlan = LROOESecurityProvider.GetInheritedSecPolicy(ProvNameBelegungPlanung)
-        m_SecPolicyExtern = LROOESecurityProvider.GetInheritedSecPolicy(ProvNameExtern)
+        m_SecPolicyBelegung = DRARALIOSecurityProvider.GetInheritedSecPolicy(ProvidedNameBelegung)
+        m_SecPolicyBelegungBest = DRARALIOSecurityProvider.GetInheritedSecPolicy(ProvNameBelegungBestand)
+        m_SecPolicyBelegungPlan = DRARALIOSecurityProvider.GetInheritedSecPolicy(ProvNameBelegungPlanung)
+        m_SecPolicyExtern = DRARALIOSecurityProvider.GetInheritedSecPolicy(ProvNameExtern)
     End Sub
 
 
@@ -445,7 +445,7 @@ Partial Public Class TSAusgabe
             sqlAbtsAnders &= "inner join ixuser On T_FM_BELEGPERS.PNR=ixUser.PNR " & vbNewLine
             sqlAbtsAnders &= "left join T_FM_ABTEILUNG As ABTGRP On T_FM_ABTEILUNG.GRP_ID=ABTGRP.GRP_ID" & vbNewLine
             sqlAbtsAnders &= "WHERE" & vbNewLine
-            sqlAbtsAnders &= "ixUser.id=" & LROOESecurityProvider.CurrentUser.ID & " And" & vbNewLine
+            sqlAbtsAnders &= "ixUser.id=" & DRARALIOSecurityProvider.CurrentUser.ID & " And" & vbNewLine
             sqlAbtsAnders &= "T_FM_VERSION.BESTAND<>0" & vbNewLine
 
             Dim abids As String = ""

@@ -1,6 +1,6 @@
 Imports System.Drawing.Imaging
 Imports System.Drawing.Printing
-Imports GarlaRen.XMLStructure
+Imports TORTERIO.XMLStructure
 
 Imports System.Drawing.Drawing2D
 Imports System.Runtime.CompilerServices

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
-Imports XMLStructure
-Imports RKVView.BLL
+Imports TORTERIO.XMLStructure
+Imports TORTERIO.BLL
 Imports FastColoredTextBoxNS
 Imports System
 Imports System.Collections

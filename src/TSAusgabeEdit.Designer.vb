@@ -26,7 +26,7 @@ Partial Class TSAusgabeEdit
         Dim DataGridViewCellStyle2 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim DataGridViewCellStyle3 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(TSAusgabeEdit))
-        Me.dgAusgabe = New ISH.ISH_DataGridView()
+        Me.dgAusgabe = New TORTERIO.TORTERIO_DataGridView()
         Me.coldel = New System.Windows.Forms.DataGridViewImageColumn()
         Me.cmdSave = New System.Windows.Forms.Button()
         Me.cmdClose = New System.Windows.Forms.Button()
@@ -36,7 +36,7 @@ Partial Class TSAusgabeEdit
         Me.cmdAuswaehlen = New System.Windows.Forms.Button()
         Me.cmdIAuswaehlen = New System.Windows.Forms.Button()
         Me.cmdNAuswaehlen = New System.Windows.Forms.Button()
-        Me.DataGridFilterBox1 = New ISH.DataGridFilterBox()
+        Me.DataGridFilterBox1 = New TORTERIO.DataGridFilterBox()
         Me.lbAnzahl = New System.Windows.Forms.Label()
         Me.FlowLayoutPanel1 = New System.Windows.Forms.FlowLayoutPanel()
         Me.chkShowAlle = New System.Windows.Forms.CheckBox()
@@ -246,7 +246,7 @@ Partial Class TSAusgabeEdit
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents dgAusgabe As ISH.ISH_DataGridView
+    Friend WithEvents dgAusgabe As TORTERIO.TORTERIO_DataGridView
     Friend WithEvents cmdClose As System.Windows.Forms.Button
     Friend WithEvents cmdSave As System.Windows.Forms.Button
     Friend WithEvents cmdLoad As System.Windows.Forms.Button
@@ -256,7 +256,7 @@ Partial Class TSAusgabeEdit
     Friend WithEvents cmdIAuswaehlen As System.Windows.Forms.Button
     Friend WithEvents coldel As System.Windows.Forms.DataGridViewImageColumn
     Friend WithEvents cmdCopy As System.Windows.Forms.Button
-    Friend WithEvents DataGridFilterBox1 As ISH.DataGridFilterBox
+    Friend WithEvents DataGridFilterBox1 As TORTERIO.DataGridFilterBox
     Friend WithEvents FlowLayoutPanel1 As FlowLayoutPanel
     Friend WithEvents lbAnzahl As Label
     Friend WithEvents chkShowAlle As CheckBox

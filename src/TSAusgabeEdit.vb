@@ -1,6 +1,6 @@
 Imports System.Collections.Generic
 Imports System.Windows.Forms
-Imports ISH
+Imports TORTERIO
 Imports System.Data
 Imports System.Linq
 
@@ -9,13 +9,13 @@ Imports System.Linq
 ''' </summary>
 Public Class TSAusgabeEdit
 
-    Dim m_datasource As ISH.XMLStructure.ISHDataSource
+    Dim m_datasource As TORTERIO.XMLStructure.TORTERIODataSource
     Dim m_dtRaumOriginal As DataTable
     Dim m_dtRaum As DataTable
     Dim m_dt As DataTable
     Dim m_DOC As SerienDruckDokument
 
-    Public Sub New(Ds As ISH.XMLStructure.ISHDataSource, dtRaum As System.Data.DataTable, DOC As SerienDruckDokument)
+    Public Sub New(Ds As TORTERIO.XMLStructure.TORTERIODataSource, dtRaum As System.Data.DataTable, DOC As SerienDruckDokument)
 
         InitializeComponent()
 
@@ -257,7 +257,7 @@ Public Class TSAusgabeEdit
             End If
 
         Catch ex As Exception
-            ISH.LogHandler.ShowError(GetType(TSAusgabeEdit), "Fehler beim Anzeigen der Spalten " & vbNewLine & ex.Message, ex)
+            TORTERIO.LogHandler.ShowError(GetType(TSAusgabeEdit), "Fehler beim Anzeigen der Spalten " & vbNewLine & ex.Message, ex)
         End Try
 
     End Sub

@@ -17,7 +17,7 @@ Imports TORTERIO.BLL.Documents
 <PlugInInfoAttribute("Tuerschilder", False, "Tuerschilderstellung.",
                      False, "",
                      True),
-SecurityInfoAttribute(New String() {ProvidedName})>
+SecurityInfoAttribute(New String() {TSMain.ProvidedName})>
 Public Class TSMain : Inherits AbstractPlugInUC
 
     'MUSTER
@@ -127,7 +127,7 @@ Public Class TSMain : Inherits AbstractPlugInUC
             Me.cmdEdit.Enabled = Me.lstDoc.SelectedItems.Count > 0 AndAlso m_secPolicy.AllowWrite
             Me.cmdPrint.Enabled = Me.lstDoc.SelectedItems.Count > 0
             Me.cmdSave.Enabled = m_secPolicy.AllowWrite
-            TORTERIO.Scripting.SerienDruckScriptExtender.m_ds = m_datasource
+            SerienDruckScriptExtender.m_ds = m_datasource
             GC.Collect()
             GC.WaitForPendingFinalizers()
 
@@ -259,6 +259,7 @@ Public Class TSMain : Inherits AbstractPlugInUC
 
             For Each Item As ListViewItem In lstDoc.Items
                 Dim CurrentElementFile As String = Path.Combine(m_RootPath, Item.Text & ".xml")
+                Dim doc As Object = If(TypeOf Item.Tag Is String, LoadDocument(CStr(Item.Tag)), Item.Tag)
 
                 If Not Directory.Exists(m_RootPath) Then
                     Directory.CreateDirectory(m_RootPath)
@@ -268,7 +269,7 @@ Public Class TSMain : Inherits AbstractPlugInUC
                 End If
 
                 _stream = New FileStream(CurrentElementFile, FileMode.CreateNew, FileAccess.ReadWrite)
-                formatter.Serialize(_stream, Item.Tag)
+                formatter.Serialize(_stream, doc)
                 _stream.Close()
                 _stream.Dispose()
 
@@ -306,8 +307,9 @@ Handles cmdEdit.Click
             If curr.Name <> doc.Name Then 'MUSTER ANFANG
                 'Datenbank Liegenschaftsbezug
                 Dblayer.UpdateTuerschildname(m_datasource, doc.Name, curr.Name)
-                curr.Name = doc.Key
+                curr.Name = doc.Name
                 curr.Text = doc.Name
+                curr.Tag = doc
             End If
 
             curr.SubItems("BESCHR").Text = doc.Beschreibung
@@ -326,7 +328,7 @@ Handles cmdEdit.Click
         If CheckInvalidPathChars(txtElemName.Text) Then
             Dim doc As New SerienDruckDokument
             doc.Name = txtElemName.Text
-            Dim lstElem As ListViewItem = Me.lstDoc.Items.Add(doc.Key, doc.Name, "")
+            Dim lstElem As ListViewItem = Me.lstDoc.Items.Add(doc.Name, doc.Name, "")
             lstElem.Tag = doc
             lstElem.SubItems.Add("").Name = "BESCHR"
             lstElem.SubItems.Add("").Name = "DATUM"
@@ -585,7 +587,7 @@ CType(formatter.Deserialize(_stream), Dictionary(Of String, EResBase))
             If Me.lstDoc.SelectedItems.Count > 0 Then
                 If MsgBox("Wollen Sie das Türschild wirklich kopieren?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     Dim TuerschildName = Me.lstDoc.SelectedItems(0).Name
-                    Dim directoryPath = System.IO.Path.Combine(TORTERIO.PlugInLib.PlugInManager.AppDataPath, "Seriesprint")
+                    Dim directoryPath = m_RootPath
                     Dim filePath = System.IO.Path.Combine(directoryPath, TuerschildName & ".xml")
                     Dim filePathCopy = System.IO.Path.Combine(directoryPath, TuerschildName & "_Copy" & ".xml")
 

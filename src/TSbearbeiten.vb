@@ -18,7 +18,6 @@ Partial Public Class TSbearbeiten
     ''' This is Shared, so it is built once, when the class is first used. Template files are stored
     ''' here as name plus ".xml".
     ''' </summary>
-    Private Shared m_RootPath As String = Path.Combine(TORTERIO.PlugInLib.PlugInManager.AppDataPath, "Seriesprint")
 #Region "Eigenschaften"
     ''' <summary>
     ''' Prüft ob an irgendeiner Stelle im Control mit Properten gearbeitet wurde
@@ -266,8 +265,8 @@ Partial Public Class TSbearbeiten
         ' Name_alt holds the name from construction, and comparing the two paths detects a rename.
         ' Example: Name_alt "Tuer" and Name "Raum" move Seriesprint\Tuer.xml to
         ' Seriesprint\Raum.xml.
-        Dim name_alt As String = m_RootPath & "\" & Me.m_Doc.Name_alt & ".xml"
-        Dim name As String = m_RootPath & "\" & Me.m_Doc.Name & ".xml"
+        Dim name_alt As String = TSMain.m_RootPath & "\" & Me.m_Doc.Name_alt & ".xml"
+        Dim name As String = TSMain.m_RootPath & "\" & Me.m_Doc.Name & ".xml"
 
         ' The name is checked before any file is touched, and an invalid or blank name keeps the
         ' panel open. If only the letter case changed, the two paths differ, but on a

@@ -1,0 +1,87 @@
+' Test helpers: a fresh template folder and settings, the host window with the plug-in loaded,
+' and a timer that answers message boxes and drives modal dialogs so that no run hangs.
+Imports System.Reflection
+Imports TORTERIO.XMLStructure
+
+Public Class TestHost : Implements IDisposable
+    Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "garlaren-test-" & Guid.NewGuid.ToString("N"))
+    Public ReadOnly Messages As New List(Of String)
+    ''' <summary>Answers for the next message boxes (default: Yes where asked, else OK).</summary>
+    Public ReadOnly Answers As New Queue(Of DialogResult)
+    ''' <summary>Actions for the next modal forms other than message boxes, in order.</summary>
+    Public ReadOnly Dialogs As New Queue(Of Action(Of Form))
+    Private ReadOnly m_Timer As New Timer With {.Interval = 50}
+    Private ReadOnly m_Seen As New HashSet(Of Form)
+    Private m_Window As Host.HostWindow
+
+    Public Sub New(Optional settings As Dictionary(Of String, String) = Nothing)
+        Directory.CreateDirectory(Path.Combine(Root, "Seriesprint"))
+        Dim file As String = Path.Combine(Root, "host.settings.xml")
+        Dim x = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "host.settings.xml"))
+        Dim values As New Dictionary(Of String, String) From {{"AppDataPath", Root}, {"AppDataTemplatePath", Root}}
+        If settings IsNot Nothing Then
+            For Each kv In settings
+                values(kv.Key) = kv.Value
+            Next
+        End If
+        For Each kv In values
+            x.Root.Elements("add").Where(Function(e) e.@key = kv.Key).Remove()
+            x.Root.Add(<add key=<%= kv.Key %> value=<%= kv.Value %>/>)
+        Next
+        x.Save(file)
+        Environment.SetEnvironmentVariable("TORTERIO_SETTINGS", file)
+        TORTERIO.HostSettings.Reload()
+        AddHandler m_Timer.Tick, AddressOf Tick
+        m_Timer.Start()
+    End Sub
+
+    Public ReadOnly Property TemplateFolder As String
+        Get
+            Return Path.Combine(Root, "Seriesprint")
+        End Get
+    End Property
+
+    Public Function DataSource() As TORTERIODataSource
+        Return XMLProject.ActiveProject.GetDataSource("RKVView")
+    End Function
+
+    ''' <summary>Opens the host window, which loads the plug-in, and returns the plug-in.</summary>
+    Public Function Open() As TSMain
+        m_Window = New Host.HostWindow
+        m_Window.Show()
+        Application.DoEvents()
+        Return CType(m_Window.PlugIn, TSMain)
+    End Function
+
+    Public ReadOnly Property Window As Host.HostWindow
+        Get
+            Return m_Window
+        End Get
+    End Property
+
+    Private Sub Tick(sender As Object, e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If m_Seen.Contains(f) OrElse Not f.Visible Then Continue For
+            If f.GetType.Name = "MessageBoxForm" Then
+                m_Seen.Add(f)
+                Dim t = f.GetType
+                Messages.Add(CStr(t.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                Dim buttons = CType(t.GetField("msgbox_buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), MessageBoxButtons)
+                f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(),
+                    If(buttons = MessageBoxButtons.YesNo OrElse buttons = MessageBoxButtons.YesNoCancel, DialogResult.Yes, DialogResult.OK))
+            ElseIf f.Modal AndAlso Dialogs.Count > 0 Then
+                m_Seen.Add(f)
+                Dialogs.Dequeue()(f)
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Timer.Stop()
+        If m_Window IsNot Nothing Then m_Window.Dispose()
+        Try
+            Directory.Delete(Root, True)
+        Catch
+        End Try
+    End Sub
+End Class
