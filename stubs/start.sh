@@ -3,6 +3,7 @@
 # queue, then opens the host window with the door-sign plug-in (under Xvfb where there is no display).
 set -eu
 cd "$(dirname "$0")/.."
+export TORTERIO_PGPORT=${TORTERIO_PGPORT:-55432}
 dotnet build GarlaRen.sln -v q -nologo
 bash stubs/db/start.sh
 bash stubs/cups.sh

@@ -2,6 +2,7 @@
 # Builds everything and runs all tests against a fresh database and the PDF printer queue.
 set -eu
 cd "$(dirname "$0")/.."
+export TORTERIO_PGPORT=${TORTERIO_PGPORT:-55432}
 dotnet build GarlaRen.sln -v q -nologo
 bash stubs/db/start.sh
 bash stubs/cups.sh

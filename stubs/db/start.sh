@@ -5,8 +5,8 @@
 set -e
 cd "$(dirname "$0")"
 BIN=/usr/lib/postgresql/15/bin
-DATA=${TORTERIO_PGDATA:-/tmp/garlaren-pgdata}
 PORT=${TORTERIO_PGPORT:-55432}
+DATA=${TORTERIO_PGDATA:-/tmp/garlaren-pgdata-$PORT}
 DB=${TORTERIO_PGDB:-torterio}
 PG() { runuser -u postgres -- "$@"; }
 if [ "$1" = stop ]; then

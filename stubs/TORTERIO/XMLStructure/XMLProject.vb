@@ -10,9 +10,9 @@ Namespace TORTERIO.XMLStructure
         Public Shared Property ActiveProject As New XMLProject
 
         ''' <summary>A data source on the connection string of setting "Connection.&lt;name&gt;" (default:
-        ''' setting "Connection", else the local sample database).</summary>
+        ''' setting "Connection").</summary>
         Public Function GetDataSource(name As String) As TORTERIODataSource
-            Return New TORTERIODataSource(HostSettings.Get("Connection." & name, HostSettings.Get("Connection", "Host=localhost;Port=55432;Database=torterio;Username=postgres")))
+            Return New TORTERIODataSource(HostSettings.Get("Connection." & name, HostSettings.Get("Connection")))
         End Function
     End Class
 
