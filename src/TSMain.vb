@@ -638,7 +638,6 @@ CType(formatter.Deserialize(_stream), Dictionary(Of String, EResBase))
                             'second
                             If s1 <> temp Then
                                 s1 = "Raumbezeichnungen variieren! Wenn Sie speichern werden alle Bezeichnungen durch den eingegebenen Wert ersetzt."
-                                Exit For
                             End If
                         End If
 
@@ -650,7 +649,6 @@ CType(formatter.Deserialize(_stream), Dictionary(Of String, EResBase))
                             'second
                             If s2 <> temp Then
                                 s2 = "Raumbezeichnungen variieren! Wenn Sie speichern werden alle Bezeichnungen durch den eingegebenen Wert ersetzt."
-                                Exit For
                             End If
                         End If
                         temp = dr("BEZ4").ToString()
@@ -671,7 +669,6 @@ CType(formatter.Deserialize(_stream), Dictionary(Of String, EResBase))
                             'second
                             If b5 <> temp Then
                                 b5 = "-1"
-                                Exit For
                             End If
                         End If
                         If dr("COLOR_ID").ToString <> String.Empty Then

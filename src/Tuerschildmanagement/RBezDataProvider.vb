@@ -93,7 +93,7 @@ Namespace Tuerschildmanagement
                 If strIds Is Nothing = False Then
                     For Each strIDRKV As String In strIds
                         If DRARALIOSecurityProvider.GetInheritedSecPolicyProjectDependend("Tuerschilder", strIDRKV).AllowRead Then
-                            Dim tab As DataTable = m_ds.RunQuery("SELECT * FROM T_FM_RAUM_BEZ WHERE Left(RKV_Id,14)='" & If(strIDRKV, String.Empty).Replace("'", "''") & "'")
+                            Dim tab As DataTable = m_ds.RunQuery("SELECT bez.*,lu.NAME as COLOR_NAME FROM T_FM_RAUM_BEZ as bez LEFT JOIN T_FM_LOOKUP as lu on bez.COLOR_ID=lu.ID WHERE Left(RKV_Id,14)='" & If(strIDRKV, String.Empty).Replace("'", "''") & "'")
 
                             If tab Is Nothing = False AndAlso tab.Rows.Count > 0 Then
                                 PublishData(tab.Select)
