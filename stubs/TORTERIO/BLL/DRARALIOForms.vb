@@ -149,6 +149,10 @@ Namespace TORTERIO.BLL.DRARALIO
             End Try
             RaiseEvent UpdateReportDataSetEvent(Me, e)
             dgData.DataSource = If(e.UpdatedData, e.Data)
+            ' Mono's grid generates no column for Byte() (images, e.g. QR codes); add it as .NET does.
+            For Each c As DataColumn In CType(dgData.DataSource, DataTable).Columns
+                If c.DataType Is GetType(Byte()) AndAlso Not dgData.Columns.Contains(c.ColumnName) Then dgData.Columns.Add(New DataGridViewImageColumn With {.Name = c.ColumnName, .DataPropertyName = c.ColumnName})
+            Next
         End Sub
     End Class
 End Namespace
