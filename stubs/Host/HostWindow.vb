@@ -31,8 +31,8 @@ Public Class HostWindow : Inherits Form
         Dim ds As TORTERIODataSource = XMLProject.ActiveProject.GetDataSource("RKVView")
         XMLDoc.CurrentXMLDoc = XMLDoc.Open(ds)
         ShowRooms()
-        AddHandler PlugInManager.Instance.InformationPublished, Sub(target, topic, key, data) ShowRooms()
-        AddHandler PlugInManager.HelpRequested, Sub(owner, url) lblStatus.Text = "Hilfe: " & url
+        AddHandler PlugInManager.Instance.InformationPublished, AddressOf Published
+        AddHandler PlugInManager.HelpRequested, AddressOf HelpRequested
         AddHandler lstRooms.SelectedIndexChanged, AddressOf RoomsSelected
         Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GarlaRen.dll"))
         Dim t As Type = asm.GetTypes().First(Function(x) GetType(AbstractPlugInUC).IsAssignableFrom(x) AndAlso
@@ -42,6 +42,20 @@ Public Class HostWindow : Inherits Form
         PlugIn.ContainerFormMenu = menu
         PlugIn.Dock = DockStyle.Fill
         panPlugIn.Controls.Add(PlugIn)
+    End Sub
+
+    Private Sub Published(target As String, topic As String, key As String, data As Dictionary(Of String, TORTERIO.PropertyValue))
+        ShowRooms()
+    End Sub
+
+    Private Sub HelpRequested(owner As Control, url As String)
+        lblStatus.Text = "Hilfe: " & url
+    End Sub
+
+    Protected Overrides Sub Dispose(disposing As Boolean)
+        RemoveHandler PlugInManager.Instance.InformationPublished, AddressOf Published
+        RemoveHandler PlugInManager.HelpRequested, AddressOf HelpRequested
+        MyBase.Dispose(disposing)
     End Sub
 
     Protected Overrides Sub OnShown(e As EventArgs)
