@@ -531,9 +531,9 @@ Public Class SerienDruckElement
         If m_ScriptExpr Is Nothing Then BuildScriptExpressions()
         If m_ScriptExpr IsNot Nothing Then
             CType(m_ScriptExpr.UserObjects("TSData"), SerienDruckScriptExtender).Row = DR
-            m_RgnFillColor = CInt(m_ScriptExpr.RunInstance("RgnFillColor", Nothing))
-            m_Image = CType(m_ScriptExpr.RunInstance("Image", Nothing), Image)
-            m_Text = CType(m_ScriptExpr.RunInstance("Text", Nothing), String)
+            If Me.m_RgnFillColorExpr <> String.Empty Then m_RgnFillColor = CInt(m_ScriptExpr.RunInstance("RgnFillColor", Nothing))
+            If Me.m_ImageExpr <> String.Empty Then m_Image = CType(m_ScriptExpr.RunInstance("Image", Nothing), Image)
+            If Me.m_TextExpr <> String.Empty AndAlso Me.m_TextExpr.ToLower.StartsWith("vb:") Then m_Text = CType(m_ScriptExpr.RunInstance("Text", Nothing), String)
             If Me.m_TextColorExpr <> String.Empty Then
                 m_TextColor = CType(m_ScriptExpr.RunInstance("TextColor", Nothing), Integer)
             End If

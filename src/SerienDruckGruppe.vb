@@ -201,9 +201,9 @@ Public Class SerienDruckGruppe
                         ' Continuing with area Y 50 and Height 40: NewMiddle = 70, so NewY =
                         ' 10 + 48 - 2 = 56.
                         Dim NewY As Single = m_AffectedElements(0).YPos + (NewMiddle - OldMiddle) - (s.Height * ScaleY) / 2
-                        ' The returned Y is the element's original YPos plus NewY; for the
-                        ' first element that is 10 + 56 = 66.
-                        Return New PointF(Elem.XPos, p.Y + NewY)
+                        ' The returned Y is the element's slot moved by NewY less the first
+                        ' YPos; for the first element that is 10 + 56 - 10 = 56.
+                        Return New PointF(Elem.XPos, p.Y + NewY - m_AffectedElements(0).YPos)
                     End If
                 End If
             End If
