@@ -139,10 +139,10 @@ Public Class RenderTests
                                    If scripted Then
                                        a.TextExpr = "vb:Return TSData.Field(""NUTZUNG"") & "" "" & TSData.GetAttributeByRKVID(TSData.Field(""RKV_ID""), ""BODEN"")"
                                        p.TextExpr = "vb:Return IO.Path.GetFileName(TSData.AppDataPath)"
-                                       c.TextColorExpr = "Return If(TSData.Field(""NUTZUNG"").StartsWith(""Bespr""), Color.Red, Color.Blue).ToArgb"
+                                       c.TextColorExpr = "Return If(TSData.Field(""RKV_ID"").EndsWith(""-003""), Color.Red, Color.Blue).ToArgb"
                                        g.RgnFillColorExpr = "Return CInt(TSData.Field(""RAUM_COLOR""))"
                                    Else
-                                       a.Text = "Besprechungsraum Nord Parkett"
+                                       a.Text = dt.Rows(0)("NUTZUNG") & " Parkett"
                                        p.Text = Path.GetFileName(host.Root)
                                        c.TextColor = Color.Red
                                        g.RgnFillColor = Color.FromArgb(CInt(dt.Rows(0)("RAUM_COLOR")))
