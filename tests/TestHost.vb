@@ -78,7 +78,10 @@ Public Class TestHost : Implements IDisposable
 
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Timer.Stop()
-        If m_Window IsNot Nothing Then m_Window.Dispose()
+        ' also the plug-in's own windows (print dialog, room selection), so no later test finds them
+        For Each f In Application.OpenForms.Cast(Of Form).ToList()
+            f.Dispose()
+        Next
         Try
             Directory.Delete(Root, True)
         Catch
