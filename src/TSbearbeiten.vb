@@ -14,10 +14,6 @@ Partial Public Class TSbearbeiten
     ''' </summary>
     Private m_PropertyChanged As Boolean = False
 
-    ''' <summary>
-    ''' This is Shared, so it is built once, when the class is first used. Template files are stored
-    ''' here as name plus ".xml".
-    ''' </summary>
 #Region "Eigenschaften"
     ''' <summary>
     ''' Prüft ob an irgendeiner Stelle im Control mit Properten gearbeitet wurde
