@@ -102,7 +102,6 @@ Partial Class FResEditor
         Me.colName.DataPropertyName = "name"
         Me.colName.HeaderText = "Name"
         Me.colName.Name = "colName"
-        Me.colName.ReadOnly = True
         Me.colName.Width = 200
         '
         'colImg

@@ -431,6 +431,7 @@ SerienDruckDokument)
         Return doc
     End Function
     Private Sub LoadEmbeddedRessources()
+        EResMan.Ressources = New Dictionary(Of String, EResBase)
         If File.Exists(Path.Combine(m_RootPath, "EmbedRes.bin")) Then
             Dim formatter As New BinaryFormatter
             formatter.AssemblyFormat = System.Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple

@@ -1,6 +1,14 @@
 ' Stand-in for the host's own controls: themed grid, list, property grid and tree, and the grid filter box.
 Namespace TORTERIO
     Public Class TORTERIO_DataGridView : Inherits DataGridView
+        ''' <summary>An image cell holding DBNull shows no image, as on .NET (Mono's grid throws painting it).</summary>
+        Protected Overrides Sub OnCellFormatting(e As DataGridViewCellFormattingEventArgs)
+            If e.Value Is DBNull.Value AndAlso e.DesiredType Is GetType(Image) Then
+                e.Value = Nothing
+                e.FormattingApplied = True
+            End If
+            MyBase.OnCellFormatting(e)
+        End Sub
     End Class
 
     Public Class TORTERIO_ListView : Inherits ListView
