@@ -7,6 +7,7 @@ Namespace TORTERIO.XMLStructure
     Public Class TORTERIODataSource
         Private ReadOnly m_ConnectionString As String
         Private m_Connection As NpgsqlConnection
+        Private m_Held As Boolean
 
         Public Sub New(connectionString As String)
             m_ConnectionString = connectionString
@@ -19,12 +20,16 @@ Namespace TORTERIO.XMLStructure
             End Get
         End Property
 
+        ''' <summary>Opens the connection and keeps it open until CloseConnection; without it each
+        ''' command opens the connection and closes it again.</summary>
         Public Function OpenConnection() As Boolean
             If Connection.State <> ConnectionState.Open Then Connection.Open()
+            m_Held = True
             Return True
         End Function
 
         Public Sub CloseConnection()
+            m_Held = False
             If m_Connection IsNot Nothing Then m_Connection.Close()
         End Sub
 
@@ -33,12 +38,14 @@ Namespace TORTERIO.XMLStructure
         End Function
 
         Public Function RunQuery(sql As String, ParamArray params As DbParameter()) As DataTable
-            Dim dt As New DataTable
             ' Fill, not Load: the plug-in writes into the tables, so no read-only columns or keys
-            Using cmd As DbCommand = NewCommand(sql, params), da As New NpgsqlDataAdapter(CType(cmd, NpgsqlCommand))
-                da.Fill(dt)
-            End Using
-            Return dt
+            Return Run(sql, params, Function(cmd)
+                                        Dim dt As New DataTable
+                                        Using da As New NpgsqlDataAdapter(CType(cmd, NpgsqlCommand))
+                                            da.Fill(dt)
+                                        End Using
+                                        Return dt
+                                    End Function)
         End Function
 
         Public Function GetFirstRow(sql As String) As DataRow
@@ -47,23 +54,24 @@ Namespace TORTERIO.XMLStructure
         End Function
 
         Public Function GetValue(sql As String, ParamArray params As DbParameter()) As Object
-            Using cmd As DbCommand = NewCommand(sql, params)
-                Return cmd.ExecuteScalar()
-            End Using
+            Return Run(sql, params, Function(cmd) cmd.ExecuteScalar())
         End Function
 
         Public Function ExcecuteNonQuery(sql As String, ParamArray params As DbParameter()) As Integer
-            Using cmd As DbCommand = NewCommand(sql, params)
-                Return cmd.ExecuteNonQuery()
-            End Using
+            Return Run(sql, params, Function(cmd) cmd.ExecuteNonQuery())
         End Function
 
-        Private Function NewCommand(sql As String, params As DbParameter()) As DbCommand
-            OpenConnection()
-            Dim cmd As DbCommand = Connection.CreateCommand()
-            cmd.CommandText = TSqlTranslator.Translate(sql)
-            If params IsNot Nothing Then cmd.Parameters.AddRange(params)
-            Return cmd
+        Private Function Run(Of T)(sql As String, params As DbParameter(), work As Func(Of DbCommand, T)) As T
+            If Connection.State <> ConnectionState.Open Then Connection.Open()
+            Try
+                Using cmd As DbCommand = Connection.CreateCommand()
+                    cmd.CommandText = TSqlTranslator.Translate(sql)
+                    If params IsNot Nothing Then cmd.Parameters.AddRange(params)
+                    Return work(cmd)
+                End Using
+            Finally
+                If Not m_Held Then m_Connection.Close()
+            End Try
         End Function
     End Class
 End Namespace
