@@ -166,7 +166,7 @@ Partial Public Class TSAusgabe
             PropertyService.[Set](Of Int32)("RKVView.Tuerschilder.Printer.PaperWidth", prnDoc.DefaultPageSettings.PaperSize.Width)
             PropertyService.[Set](Of Int32)("RKVView.Tuerschilder.Printer.PaperHeight", prnDoc.DefaultPageSettings.PaperSize.Height)
             PropertyService.[Set](Of String)("RKVView.Tuerschilder.Printer.PaperSourceName", prnDoc.DefaultPageSettings.PaperSource.SourceName)
-            PropertyService.[Set](Of Drawing.Printing.PaperSourceKind)("RKVView.Tuerschilder.Printer.PaperSourceKind", prnDoc.DefaultPageSettings.PaperSource.Kind)
+            PropertyService.[Set](Of Int32)("RKVView.Tuerschilder.Printer.PaperSourceKind", prnDoc.DefaultPageSettings.PaperSource.RawKind)
             PropertyService.[Set](Of Boolean)("RKVView.Tuerschilder.Printer.Landscape", prnDoc.DefaultPageSettings.Landscape)
             PropertyService.[Set](Of String)("RKVView.Tuerschilder.Printer.PrinterName", prnDoc.PrinterSettings.PrinterName)
             PropertyService.[Set](Of String)("RKVView.Tuerschilder.AusgabeDlg.GrobVersionen", ToGVersString(m_GVersions))
@@ -460,7 +460,7 @@ Partial Public Class TSAusgabe
             End If
 
 
-            abids = abids.TrimEnd(","c)
+            abids = abids.TrimEnd(","c, " "c)
 
             ' If the user has no assignments, a negative ID is returned instead of an empty list.
             ' On any error the result is "-1".

@@ -27,7 +27,7 @@ Partial Public Class TSAusgabe
             ElseIf optGes.Checked Then
                 ObjektIDs = "'" + cbObjekte.Text.Replace("'", "''") + Strings.Right(m_FloorIds(0), 4) + "'"
             ElseIf optLieg.Checked Then
-                ObjektIDs = "'" + m_ObjIds(0).Substring(0, 6) + "'"
+                ObjektIDs = m_ObjIds(0).Substring(0, 6)
             End If
 
 
@@ -373,9 +373,9 @@ Partial Public Class TSAusgabe
 
                         Next
                         'multiline
-                        ident = ident.TrimEnd(", ")
-                        identcrlf = identcrlf.TrimEnd(vbCrLf)
-                        PersonenCrLfNachnameVorname = PersonenCrLfNachnameVorname.TrimEnd(vbCrLf)
+                        ident = ident.TrimEnd(", ".ToCharArray)
+                        identcrlf = identcrlf.TrimEnd(vbCrLf.ToCharArray)
+                        PersonenCrLfNachnameVorname = PersonenCrLfNachnameVorname.TrimEnd(vbCrLf.ToCharArray)
                         dr.Item("PERSONEN") = ident
                         dr.Item("PERSONEN_CRLF") = identcrlf
                         dr.Item("PERSONEN_CRLF_NachnameVorname") = PersonenCrLfNachnameVorname
@@ -392,9 +392,9 @@ Partial Public Class TSAusgabe
 
                         Next
                         'multiline
-                        ident = ident.TrimEnd(", ")
-                        identcrlf = identcrlf.TrimEnd(vbCrLf)
-                        PersonenCrLfNachnameVorname = PersonenCrLfNachnameVorname.TrimEnd(vbCrLf)
+                        ident = ident.TrimEnd(", ".ToCharArray)
+                        identcrlf = identcrlf.TrimEnd(vbCrLf.ToCharArray)
+                        PersonenCrLfNachnameVorname = PersonenCrLfNachnameVorname.TrimEnd(vbCrLf.ToCharArray)
                         dr.Item("PERSONEN") = ident
                         dr.Item("PERSONEN_CRLF") = identcrlf
                         dr.Item("PERSONEN_CRLF_NachnameVorname") = PersonenCrLfNachnameVorname

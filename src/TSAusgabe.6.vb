@@ -157,10 +157,10 @@ Partial Public Class TSAusgabe
                 'aufbauen der daten...
                 RaumData = CreateRoomDataTable(GetNamesPerRow())
                 ' After the edit dialog has run, only rows with AUSWAHL set to True are printed.
-                ' Rows with DBNull there are skipped. Otherwise every row of m_dtRaum is printed.
+                ' Rows with DBNull there, and rows deleted there, are skipped. Otherwise every row of m_dtRaum is printed.
                 If m_Abfrage Then
                     For Each row As DataRow In m_dtRaum.Rows
-                        If Not IsDBNull(row("AUSWAHL")) AndAlso row("AUSWAHL") = True Then
+                        If row.RowState <> DataRowState.Deleted AndAlso Not IsDBNull(row("AUSWAHL")) AndAlso row("AUSWAHL") = True Then
                             RaumData.ImportRow(row)
                         End If
                     Next

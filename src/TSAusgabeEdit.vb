@@ -68,8 +68,8 @@ Public Class TSAusgabeEdit
             Next
 
             dgAusgabe.DataSource = m_dtRaum
-            ' If the table has fewer than 37 columns, the renaming throws, the empty Catch
-            ' swallows it, and ShowSpalten is skipped.
+            ' If a named column is missing, the renaming throws, the empty Catch swallows it,
+            ' and ShowSpalten is skipped.
             spalte_umbenennen()
 
             ShowSpalten()
@@ -144,19 +144,17 @@ Public Class TSAusgabeEdit
     End Sub
 
     Private Sub spalte_umbenennen()
-        ' Fixed grid positions (coldel counted): index 2 is the table's second column. Reordering
-        ' the table's columns moves these headers onto other data.
-        dgAusgabe.Columns(2).HeaderText = "Raum-ID"
-        dgAusgabe.Columns(3).HeaderText = "Personenanzahl"
-        dgAusgabe.Columns(4).HeaderText = "Raumnummer"
+        dgAusgabe.Columns("RKV_ID").HeaderText = "Raum-ID"
+        dgAusgabe.Columns("PERSCNT").HeaderText = "Personenanzahl"
+        dgAusgabe.Columns("RAUMNR").HeaderText = "Raumnummer"
 
-        dgAusgabe.Columns(25).HeaderText = "Titel oben1"
-        dgAusgabe.Columns(26).HeaderText = "Titel oben2"
-        dgAusgabe.Columns(27).HeaderText = "Titel oben3"
+        dgAusgabe.Columns("TITO_1").HeaderText = "Titel oben1"
+        dgAusgabe.Columns("TITO_2").HeaderText = "Titel oben2"
+        dgAusgabe.Columns("TITO_3").HeaderText = "Titel oben3"
 
-        dgAusgabe.Columns(34).HeaderText = "Titel unten1"
-        dgAusgabe.Columns(35).HeaderText = "Titel unten2"
-        dgAusgabe.Columns(36).HeaderText = "Titel unten3"
+        dgAusgabe.Columns("TITU_1").HeaderText = "Titel unten1"
+        dgAusgabe.Columns("TITU_2").HeaderText = "Titel unten2"
+        dgAusgabe.Columns("TITU_3").HeaderText = "Titel unten3"
 
     End Sub
 

@@ -60,6 +60,7 @@ Public Class TestHost : Implements IDisposable
     End Property
 
     Private Sub Tick(sender As Object, e As EventArgs)
+        m_Seen.RemoveWhere(Function(f) Not f.Visible) ' a form shown again (e.g. a reused dialog) is new
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If m_Seen.Contains(f) OrElse Not f.Visible Then Continue For
             If f.GetType.Name = "MessageBoxForm" Then

@@ -1,6 +1,21 @@
 ' Stand-in for the host's own controls: themed grid, list, property grid and tree, and the grid filter box.
 Namespace TORTERIO
     Public Class TORTERIO_DataGridView : Inherits DataGridView
+        Protected Overrides Function CreateRowsInstance() As DataGridViewRowCollection
+            Return New RowCollection(Me)
+        End Function
+
+        ''' <summary>Removing a bound row deletes its item from the data source, as the grid does on .NET
+        ''' (Mono's grid only drops the row from its own list).</summary>
+        Private Class RowCollection : Inherits DataGridViewRowCollection
+            Public Sub New(grid As DataGridView)
+                MyBase.New(grid)
+            End Sub
+
+            Public Overrides Sub Remove(row As DataGridViewRow)
+                If TypeOf row.DataBoundItem Is DataRowView Then CType(row.DataBoundItem, DataRowView).Delete() Else MyBase.Remove(row)
+            End Sub
+        End Class
     End Class
 
     Public Class TORTERIO_ListView : Inherits ListView
