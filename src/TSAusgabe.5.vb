@@ -417,7 +417,10 @@ Partial Public Class TSAusgabe
         ' The flag is set before ShowDialog, because the dialog starts rendering pages as soon as
         ' it opens.
         m_PrintPreview = True
+        Dim prnController As Drawing.Printing.PrintController = prnDoc.PrintController
         prnDialog.ShowDialog(Me)
+        ' Mono's preview leaves its own controller on the document; printing then makes no pages.
+        prnDoc.PrintController = prnController
     End Sub
 
 #End Region

@@ -304,6 +304,8 @@ Public Class PrintTests : Implements IDisposable
             Dim dlg = OpenPrint(host, doc)
             Dim started As Integer
             AddHandler dlg.prnDoc.BeginPrint, Sub() started += 1
+            Assert.Equal(2, Preview(host, dlg))
+            started = 0
             Dim t0 = Date.Now.AddSeconds(-2)
             dlg.cmdErstellen.PerformClick()
             Assert.Equal(1, started)
