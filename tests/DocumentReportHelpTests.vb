@@ -6,13 +6,8 @@ Imports TORTERIO.PlugInLib
 
 Public Class DocumentReportHelpTests
 
-    Private Shared Sub Raise(c As Object, method As String, e As EventArgs)
-        c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
-    End Sub
-
-    ''' <summary>Clicks a cell's content (the link) as the grid does.</summary>
     Private Shared Sub ClickCell(dg As DataGridView, column As String, row As Integer)
-        Raise(dg, "OnCellContentClick", New DataGridViewCellEventArgs(dg.Columns(column).Index, row))
+        TestHost.CellClick(dg, dg.Columns(column).Index, row)
     End Sub
 
     Private Shared Function Header(ts As TSMain) As ucHeader

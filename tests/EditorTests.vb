@@ -6,40 +6,21 @@ Imports TORTERIO.BLL.Documents
 
 Public Class EditorTests
     Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
-    Private m_Err As Exception
-
-    ''' <summary>Runs act on the next modal form from its own message loop (so that message boxes and
-    ''' dialogs it opens are answered too); a failure is kept for Check and closes the form.</summary>
-    Private Function Later(act As Action(Of Form)) As Action(Of Form)
-        Return Sub(f) f.BeginInvoke(New MethodInvoker(
-            Sub()
-                Try
-                    act(f)
-                Catch ex As Exception
-                    If m_Err Is Nothing Then m_Err = ex
-                    f.Close()
-                End Try
-            End Sub))
-    End Function
-
-    Private Sub Check()
-        If m_Err IsNot Nothing Then Throw New Exception("in a dialog: " & m_Err.Message, m_Err)
-    End Sub
 
     ''' <summary>Opens the template in the editor ("Schema bearbeiten"), runs act and closes the editor.</summary>
     Private Sub Edit(host As TestHost, ts As TSMain, name As String, act As Action(Of TSbearbeiten))
-        host.Dialogs.Enqueue(Later(Sub(f)
+        host.Dialogs.Enqueue(New Action(Of Form)(Sub(f)
                                        act(f.Controls.OfType(Of TSbearbeiten).First())
                                        If f.Visible Then f.Close()
                                    End Sub))
         TemplateListTests.Item(ts, name).Selected = True
         ts.cmdEdit.PerformClick()
-        Check()
+        host.Check()
     End Sub
 
     ''' <summary>Answers the next file dialog with the given file.</summary>
     Private Function FileDialog(file As String) As Action(Of Form)
-        Return Later(Sub(f)
+        Return New Action(Of Form)(Sub(f)
                          ' Lets Mono's thumbnail thread finish, else the button waits for it forever.
                          For i = 1 To 25
                              Application.DoEvents()
@@ -275,7 +256,7 @@ Public Class EditorTests
                                          For Each fe In {"Titel.TextExpr", "Titel.TextColorExpr", "Rahmen.RgnFillColorExpr", "Logo.ImageExpr"}
                                              Dim p = fe.Split("."c)
                                              ed.trvDoc.SelectedNode = Node(ed, p(0))
-                                             host.Dialogs.Enqueue(Later(Sub(f)
+                                             host.Dialogs.Enqueue(New Action(Of Form)(Sub(f)
                                                                             Dim box = f.Controls.OfType(Of FastColoredTextBoxNS.FastColoredTextBox).Single()
                                                                             shown.Add(box.Text)
                                                                             box.Text = "Return " & p(1)
@@ -294,7 +275,7 @@ Public Class EditorTests
                                          Next
                                          ed.trvDoc.SelectedNode = Node(ed, "Titel")
                                          For Each answer In {DialogResult.OK, DialogResult.Cancel}
-                                             host.Dialogs.Enqueue(Later(Sub(f)
+                                             host.Dialogs.Enqueue(New Action(Of Form)(Sub(f)
                                                                             Dim fe = CType(f, TORTERIO.BLL.FWPFFontEditorForm)
                                                                             shown.Add(fe.WPFFont.FontString)
                                                                             fe.WPFFont = New TORTERIO.BLL.FontInfo With {.FontString = If(answer = DialogResult.OK, "DejaVu Sans, 20pt, style=Bold", "DejaVu Serif, 8pt")}
@@ -324,17 +305,17 @@ Public Class EditorTests
     End Function
 
     Private Shared Sub ClickCell(fr As FResEditor, name As String, col As DataGridViewColumn)
-        GetType(DataGridView).GetMethod("OnCellContentClick", Flags).Invoke(fr.dgRes, {New DataGridViewCellEventArgs(col.Index, ResRow(fr, name).Index)})
+        TestHost.CellClick(fr.dgRes, col.Index, ResRow(fr, name).Index)
     End Sub
 
     ''' <summary>Opens "Eingebettete Bilder" and runs act on the editor; it is closed afterwards.</summary>
     Private Sub Resources(host As TestHost, ts As TSMain, act As Action(Of FResEditor))
-        host.Dialogs.Enqueue(Later(Sub(f)
+        host.Dialogs.Enqueue(New Action(Of Form)(Sub(f)
                                        act(CType(f, FResEditor))
                                        If f.Visible Then f.Close()
                                    End Sub))
         ts.cmdRes.PerformClick()
-        Check()
+        host.Check()
     End Sub
 
     <Fact>

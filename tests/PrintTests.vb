@@ -67,7 +67,7 @@ Public Class PrintTests : Implements IDisposable
     ''' <summary>Clicks "Vorschau"; returns the preview's page count and whether its first page shows ink (-1: no preview).</summary>
     Private Shared Function Preview(host As TestHost, dlg As TSAusgabe, Optional ByRef inked As Boolean = False) As Integer
         Dim pages As Integer = -1, ink As Boolean
-        Later(host, Sub(f)
+        host.Dialogs.Enqueue(Sub(f)
                                  Dim infos As PreviewPageInfo() = Nothing
                                  For i = 1 To 100
                                      f.Refresh()
@@ -109,17 +109,6 @@ Public Class PrintTests : Implements IDisposable
 
     ''' <summary>Runs the action on the next modal form once its own message loop runs, so that
     ''' dialogs it opens are answered too; a failure is noted in host.Messages and closes the form.</summary>
-    Private Shared Sub Later(host As TestHost, action As Action(Of Form))
-        host.Dialogs.Enqueue(Sub(f) f.BeginInvoke(New Action(Sub()
-                                                                  Try
-                                                                      action(f)
-                                                                  Catch ex As Exception
-                                                                      host.Messages.Add(ex.ToString)
-                                                                      f.Close()
-                                                                  End Try
-                                                              End Sub)))
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f In Application.OpenForms.Cast(Of Form).ToList()
             Try
@@ -383,14 +372,14 @@ Public Class PrintTests : Implements IDisposable
             Dim xml = Path.Combine(host.Root, "daten.xml")
             Dim seen As New List(Of String)
             Dim chosen = Function(dt As DataTable) dt.Select().Length & "/" & dt.Select("AUSWAHL").Length
-            Later(host, Sub(f)
+            host.Dialogs.Enqueue(Sub(f)
                             Dim ed = CType(f, TSAusgabeEdit), g = ed.dgAusgabe, dt = CType(g.DataSource, DataTable)
                             seen.Add(String.Join("|", {"RKV_ID", "RKV_ELEMENT_UID", "PERSCNT", "RAUMNR", "TITO_1", "TITU_3", "TSNR_T2"}.Select(Function(c) g.Columns(c).HeaderText)))
                             seen.Add(String.Join("|", g.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.Name)))
                             ed.chkShowAlle.Checked = True
                             seen.Add(g.Columns("BEMERKUNG_1").Visible.ToString)
                             ' the delete column of the first row
-                            GetType(DataGridView).GetMethod("OnCellContentClick", NonPub).Invoke(g, {New DataGridViewCellEventArgs(0, 0)})
+                            TestHost.CellClick(g, 0, 0)
                             seen.Add(g.Rows(0).Cells("TSNR").Value & " " & chosen(dt))
                             ed.cmdNAuswaehlen.PerformClick()
                             seen.Add(chosen(dt))
@@ -414,7 +403,7 @@ Public Class PrintTests : Implements IDisposable
             ' the six rows chosen and the copy of a chosen row, one sign per page
             Assert.Equal(7, Preview(host, dlg))
             seen.Clear()
-            Later(host, Sub(f)
+            host.Dialogs.Enqueue(Sub(f)
                             Dim ed = CType(f, TSAusgabeEdit), dt = CType(ed.dgAusgabe.DataSource, DataTable)
                             ed.cmdDel.PerformClick()
                             seen.Add(chosen(dt))

@@ -6,22 +6,6 @@ Imports TORTERIO.BLL
 Public Class SchemaTests
     Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
-    ''' <summary>Raises Click (hidden picture boxes) or CellContentClick (grid cell) as the control would.</summary>
-    Private Shared Sub Click(c As Control)
-        GetType(Control).GetMethod("OnClick", Flags).Invoke(c, {EventArgs.Empty})
-        Application.DoEvents()
-    End Sub
-
-    Private Shared Sub CellClick(g As DataGridView, col As String, row As Integer)
-        GetType(DataGridView).GetMethod("OnCellContentClick", Flags).Invoke(g, {New DataGridViewCellEventArgs(g.Columns(col).Index, row)})
-    End Sub
-
-    ''' <summary>Runs a dialog action after the timer tick that found the dialog, so that message boxes
-    ''' the action raises are answered too.</summary>
-    Private Shared Function Later(act As Action(Of Form)) As Action(Of Form)
-        Return Sub(f) f.BeginInvoke(New Action(Sub() act(f)))
-    End Function
-
     Private Shared Function Texts(c As ListControl, items As IEnumerable) As String()
         Return items.Cast(Of Object).Select(Function(o) c.GetItemText(o)).ToArray()
     End Function
@@ -90,7 +74,7 @@ Public Class SchemaTests
         Using host As New TestHost
             Dim gone = NewSchema(host, "Weg damit", "100001-001-002-005")
             Dim pr = OpenSchemaPrint(host)
-            host.Dialogs.Enqueue(Later(Sub(f)
+            host.Dialogs.Enqueue(New Action(Of Form)(Sub(f)
                                            Dim a = CType(f, FSchemaAdd)
                                            Dim n = a.dgSchema.Rows.Count
                                            a.tbSchemaname.Text = "Flur Nord"
@@ -105,10 +89,10 @@ Public Class SchemaTests
                                            row.Cells("colName").Value = "Flur Süd"
                                            Assert.True(a.cmdSave.Enabled)
                                            a.cmdSave.PerformClick()
-                                           CellClick(a.dgSchema, "colDelete", Col(a.dgSchema, "colName").ToList.IndexOf("Weg damit"))
+                                           TestHost.CellClick(a.dgSchema, a.dgSchema.Columns("colDelete").Index, Col(a.dgSchema, "colName").ToList.IndexOf("Weg damit"))
                                            a.cmdClose.PerformClick()
                                        End Sub))
-            Click(pr.picAdd)
+            TestHost.Click(pr.picAdd)
             Assert.Equal({"Schema erfolgreich angelegt", "Schemaname bereits vorhanden"}, host.Messages.Take(2))
             Assert.StartsWith("Wollen Sie das Schema wirklich löschen?", host.Messages(2))
             Assert.Equal(1, Query(host, "SELECT autoid FROM t_ts_schema WHERE schemaname = 'Flur Süd'").Length)
@@ -127,10 +111,10 @@ Public Class SchemaTests
             Query(host, "DELETE FROM t_fm_version WHERE ber_id = 17 RETURNING id")
             Dim id = NewSchema(host, "Besprechung")
             Dim pr = OpenSchemaPrint(host)
-            Click(pr.picEdit)
+            TestHost.Click(pr.picEdit)
             Assert.Equal("Bitte wählen Sie ein Schema aus.", host.Messages.Single())
             pr.cbObjekte.SelectedValue = id
-            Click(pr.picEdit)
+            TestHost.Click(pr.picEdit)
             Dim sr = Application.OpenForms.OfType(Of FSelectRoom).Single()
             Dim vers = Query(host, "SELECT id FROM t_fm_version WHERE ber_id = 17")
             Assert.Single(vers)
@@ -152,7 +136,7 @@ Public Class SchemaTests
             sr.Close()
             Application.DoEvents()
             Assert.Equal(id, CInt(pr.cbObjekte.SelectedValue))
-            Click(pr.picEdit)
+            TestHost.Click(pr.picEdit)
             Assert.Equal(vers, Query(host, "SELECT id FROM t_fm_version WHERE ber_id = 17"))
         End Using
     End Sub
@@ -163,9 +147,9 @@ Public Class SchemaTests
             Dim id = NewSchema(host, "Auswahl", "100001-001-001-004", "100001-001-001-005")
             Dim pr = OpenSchemaPrint(host)
             pr.cbObjekte.SelectedValue = id
-            Click(pr.picEdit)
+            TestHost.Click(pr.picEdit)
             Dim sr = Application.OpenForms.OfType(Of FSelectRoom).Single()
-            Click(pr.picEdit)
+            TestHost.Click(pr.picEdit)
             Assert.Single(Application.OpenForms.OfType(Of FSelectRoom))
             Dim search = Function(radio As RadioButton, text As String) As String()
                              radio.Checked = True
@@ -201,9 +185,9 @@ Public Class SchemaTests
             sr.tbFilter.SetFiltertext = ""
             sr.tbFilter.ApplyFilter()
             host.Answers.Enqueue(DialogResult.No)
-            CellClick(sr.dgZuweisung, "colDelete", 0)
+            TestHost.CellClick(sr.dgZuweisung, sr.dgZuweisung.Columns("colDelete").Index, 0)
             Assert.Equal(2, SchemaRooms(host, id).Length)
-            CellClick(sr.dgZuweisung, "colDelete", 0)
+            TestHost.CellClick(sr.dgZuweisung, sr.dgZuweisung.Columns("colDelete").Index, 0)
             Assert.Equal({"100001-001-001-005"}, SchemaRooms(host, id))
         End Using
     End Sub
@@ -213,14 +197,14 @@ Public Class SchemaTests
         Using host As New TestHost
             Dim id = NewSchema(host, "Zu löschen", "100001-001-002-001", "100001-001-002-002")
             Dim pr = OpenSchemaPrint(host)
-            Click(pr.picDel)
+            TestHost.Click(pr.picDel)
             Assert.Equal("Es muß ein Schema ausgewählt werden.", host.Messages.Single())
             pr.cbObjekte.SelectedValue = id
             host.Answers.Enqueue(DialogResult.No)
-            Click(pr.picDel)
+            TestHost.Click(pr.picDel)
             Assert.Equal(2, SchemaRooms(host, id).Length)
             pr.cbObjekte.SelectedValue = id
-            Click(pr.picDel)
+            TestHost.Click(pr.picDel)
             Assert.Equal("Wollen Sie das Schema wirklich löschen?", host.Messages.Last())
             Assert.Empty(SchemaRooms(host, id))
             Assert.Empty(Query(host, "SELECT autoid FROM t_ts_schema WHERE autoid = @p0", id))

@@ -90,7 +90,7 @@ Public Class TemplateListTests
             ts.txtElemName.Text = "Neu"
             ts.cmdAdd.PerformClick()
             ' The button is hidden in the designer; its handler is reached through its Click event.
-            GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ts.cmdSave, {EventArgs.Empty})
+            TestHost.Click(ts.cmdSave)
             Assert.Contains("Schemata erfolgreich gespeichert!", host.Messages)
             Using host2 As New TestHost
                 For Each f In Directory.GetFiles(host.TemplateFolder)

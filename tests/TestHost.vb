@@ -8,11 +8,14 @@ Public Class TestHost : Implements IDisposable
     Public ReadOnly Messages As New List(Of String)
     ''' <summary>Answers for the next message boxes (default: Yes where asked, else OK).</summary>
     Public ReadOnly Answers As New Queue(Of DialogResult)
-    ''' <summary>Actions for the next modal forms other than message boxes, in order.</summary>
+    ''' <summary>Actions for the next modal forms other than message boxes, in order. Each runs from the
+    ''' form's own message loop, so that message boxes and dialogs it opens are answered too; a failure
+    ''' is kept (Messages, Check) and closes the form.</summary>
     Public ReadOnly Dialogs As New Queue(Of Action(Of Form))
     Private ReadOnly m_Timer As New Timer With {.Interval = 50}
     Private ReadOnly m_Seen As New HashSet(Of Form)
     Private m_Window As Host.HostWindow
+    Private m_Err As Exception
 
     Public Sub New(Optional settings As Dictionary(Of String, String) = Nothing)
         Directory.CreateDirectory(Path.Combine(Root, "Seriesprint"))
@@ -72,9 +75,36 @@ Public Class TestHost : Implements IDisposable
                     If(buttons = MessageBoxButtons.YesNo OrElse buttons = MessageBoxButtons.YesNoCancel, DialogResult.Yes, DialogResult.OK))
             ElseIf f.Modal AndAlso Dialogs.Count > 0 Then
                 m_Seen.Add(f)
-                Dialogs.Dequeue()(f)
+                Dim act As Action(Of Form) = Dialogs.Dequeue()
+                f.BeginInvoke(New MethodInvoker(Sub() RunDialog(f, act)))
             End If
         Next
+    End Sub
+
+    Private Sub RunDialog(f As Form, act As Action(Of Form))
+        Try
+            act(f)
+        Catch ex As Exception
+            Messages.Add(ex.ToString)
+            If m_Err Is Nothing Then m_Err = ex
+            f.Close()
+        End Try
+    End Sub
+
+    ''' <summary>Throws the first failure of a dialog action.</summary>
+    Public Sub Check()
+        If m_Err IsNot Nothing Then Throw New Exception("in a dialog: " & m_Err.Message, m_Err)
+    End Sub
+
+    ''' <summary>Raises a control's Click as a click does (also for hidden buttons and picture boxes).</summary>
+    Public Shared Sub Click(c As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Clicks a cell's content (link, button, image) as the grid does.</summary>
+    Public Shared Sub CellClick(g As DataGridView, column As Integer, row As Integer)
+        GetType(DataGridView).GetMethod("OnCellContentClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New DataGridViewCellEventArgs(column, row)})
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
