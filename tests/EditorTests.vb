@@ -213,28 +213,6 @@ Public Class EditorTests
         view.GetType.GetMethod("DialogButtonClicked", Flags).Invoke(view, {view, EventArgs.Empty})
     End Sub
 
-    ''' <summary>A grid row's context and editor service, for rows the grid does not show.</summary>
-    Private Class GridRow : Implements ComponentModel.ITypeDescriptorContext, Windows.Forms.Design.IWindowsFormsEditorService
-        Public Property Instance As Object Implements ComponentModel.ITypeDescriptorContext.Instance
-        Public ReadOnly Property Container As ComponentModel.IContainer Implements ComponentModel.ITypeDescriptorContext.Container
-        Public ReadOnly Property PropertyDescriptor As ComponentModel.PropertyDescriptor Implements ComponentModel.ITypeDescriptorContext.PropertyDescriptor
-        Public Sub OnComponentChanged() Implements ComponentModel.ITypeDescriptorContext.OnComponentChanged
-        End Sub
-        Public Function OnComponentChanging() As Boolean Implements ComponentModel.ITypeDescriptorContext.OnComponentChanging
-            Return True
-        End Function
-        Public Function GetService(t As Type) As Object Implements IServiceProvider.GetService
-            Return If(t Is GetType(Windows.Forms.Design.IWindowsFormsEditorService), Me, Nothing)
-        End Function
-        Public Function ShowDialog(f As Form) As DialogResult Implements Windows.Forms.Design.IWindowsFormsEditorService.ShowDialog
-            Return f.ShowDialog()
-        End Function
-        Public Sub DropDownControl(c As Control) Implements Windows.Forms.Design.IWindowsFormsEditorService.DropDownControl
-        End Sub
-        Public Sub CloseDropDown() Implements Windows.Forms.Design.IWindowsFormsEditorService.CloseDropDown
-        End Sub
-    End Class
-
     Private Shared Function Find(item As GridItem, prop As String) As GridItem
         If item.PropertyDescriptor IsNot Nothing AndAlso item.PropertyDescriptor.Name = prop Then Return item
         For Each c As GridItem In item.GridItems
@@ -262,16 +240,7 @@ Public Class EditorTests
                                                                             box.Text = "Return " & p(1)
                                                                             f.Close()
                                                                         End Sub))
-                                             If p(1) <> "ImageExpr" Then
-                                                 ClickEditButton(ed.prgObject, p(1))
-                                             Else
-                                                 ' Mono's grid drops the category "Bild" (it holds a property also shown as "Bild"),
-                                                 ' so this row's editor is driven through a stand-in for the grid row.
-                                                 Dim elem = ed.prgObject.SelectedObject
-                                                 Dim pd = ComponentModel.TypeDescriptor.GetProperties(elem)(p(1))
-                                                 Dim row As New GridRow With {.Instance = elem}
-                                                 pd.SetValue(elem, CType(pd.GetEditor(GetType(Drawing.Design.UITypeEditor)), Drawing.Design.UITypeEditor).EditValue(row, row, pd.GetValue(elem)))
-                                             End If
+                                             ClickEditButton(ed.prgObject, p(1))
                                          Next
                                          ed.trvDoc.SelectedNode = Node(ed, "Titel")
                                          For Each answer In {DialogResult.OK, DialogResult.Cancel}

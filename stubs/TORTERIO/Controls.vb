@@ -31,6 +31,11 @@ Namespace TORTERIO
     End Class
 
     Public Class TORTERIO_PropertyGrid : Inherits PropertyGrid
+        ''' <summary>Sorted by name: Mono's grid drops a whole category that holds a property of the
+        ''' category's own name (e.g. "Bild" in "Bild").</summary>
+        Public Sub New()
+            PropertySort = PropertySort.Alphabetical
+        End Sub
     End Class
 
     Public Class TORTERIO_TreeView : Inherits TreeView
