@@ -105,13 +105,18 @@ Public Class TemplateListTests
     End Sub
 
     <Fact>
-    Public Sub Copy_creates_and_lists_the_copy()
+    Public Sub Copy_creates_and_lists_the_copy_also_in_the_root_folder_of_the_setting()
         Using host As New TestHost
+            ' The template folder of the setting RKVView.SeriesPrint.RootPath, used instead of Seriesprint.
+            Dim root = Path.Combine(host.Root, "Vorlagen")
+            Directory.CreateDirectory(root)
+            TORTERIO.PropertyService.Set("RKVView.SeriesPrint.RootPath", root)
             SaveTemplate(host, "Raum")
+            File.Move(Path.Combine(host.TemplateFolder, "Raum.xml"), Path.Combine(root, "Raum.xml"))
             Dim ts = host.Open()
             Item(ts, "Raum").Selected = True
             ts.cmnuCopyTuerschild.PerformClick()
-            Assert.True(File.Exists(Path.Combine(host.TemplateFolder, "Raum_Copy.xml")))
+            Assert.True(File.Exists(Path.Combine(root, "Raum_Copy.xml")))
             Assert.NotNull(Item(ts, "Raum_Copy"))
         End Using
     End Sub
