@@ -8,7 +8,6 @@ if ! lpstat -r 2>/dev/null | grep -q "is running"; then
   setsid cupsd -f >/dev/null 2>&1 </dev/null &
   for i in $(seq 1 50); do lpstat -r 2>/dev/null | grep -q "is running" && break; sleep 0.2; done
 fi
-if ! lpstat -p PDF >/dev/null 2>&1; then
-  lpadmin -p PDF -E -v cups-pdf:/ -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd
-fi
+lpadmin -p PDF -E -v cups-pdf:/ -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd
+mkdir -p ~/PDF
 lpadmin -d PDF
