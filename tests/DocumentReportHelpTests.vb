@@ -137,16 +137,13 @@ Public Class DocumentReportHelpTests
             Header(ts).cmdHelp.PerformClick()
             Assert.EndsWith("#TuerUeberschrift", PlugInManager.LastHelpTopic)
             Assert.Equal("Hilfe: " & PlugInManager.LastHelpTopic, host.Window.lblStatus.Text)
-            TemplateListTests.Item(ts, "Hilfe").Selected = True
-            ts.cmdPrint.PerformClick()
-            Dim dlg = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Controls.OfType(Of TSAusgabe).Any())
+            Dim prn = PrintTests.Drucken(ts, "Hilfe")
             Try
-                Dim prn = dlg.Controls.OfType(Of TSAusgabe).First()
                 Assert.Equal(chm, prn.hlp.HelpNamespace)
                 prn.cmdHelp.PerformClick()
                 Assert.EndsWith("#TuerDrucken", PlugInManager.LastHelpTopic)
             Finally
-                dlg.Close()
+                prn.ParentForm.Close()
             End Try
         End Using
     End Sub

@@ -31,12 +31,6 @@ Public Class EditorTests
                      End Sub)
     End Function
 
-    Private Shared Sub Save(host As TestHost, doc As SerienDruckDokument)
-        Using s As New FileStream(Path.Combine(host.TemplateFolder, doc.Name & ".xml"), FileMode.Create)
-            DocumentHelper.SerializeAndCompressData(s, doc)
-        End Using
-    End Sub
-
     Private Shared Function Load(host As TestHost, name As String) As SerienDruckDokument
         Using s = File.OpenRead(Path.Combine(host.TemplateFolder, name & ".xml"))
             Return CType(DocumentHelper.DeSerializeAndDeCompressData(New BinaryFormatter With {.Binder = New SeriesPrintBinder}, s), SerienDruckDokument)
@@ -69,7 +63,7 @@ Public Class EditorTests
     <Fact>
     Public Sub Add_field_of_every_type_refuses_a_duplicate_or_invalid_name()
         Using host As New TestHost
-            Save(host, New SerienDruckDokument With {.Name = "Schild"})
+            TemplateListTests.SaveTemplate(host, New SerienDruckDokument With {.Name = "Schild"})
             Dim ts = host.Open()
             Dim doc As SerienDruckDokument = Nothing
             Edit(host, ts, "Schild", Sub(ed)
@@ -98,7 +92,7 @@ Public Class EditorTests
     <Fact>
     Public Sub Tree_shows_icons_and_the_selected_object_and_a_grid_edit_is_saved_on_close()
         Using host As New TestHost
-            Save(host, Sample("Schild"))
+            TemplateListTests.SaveTemplate(host, Sample("Schild"))
             Dim ts = host.Open()
             Edit(host, ts, "Schild", Sub(ed)
                                          Dim root = ed.trvDoc.Nodes(0)
@@ -130,7 +124,7 @@ Public Class EditorTests
     <Fact>
     Public Sub Tree_rename_refuses_an_existing_or_empty_name_and_delete_asks_first()
         Using host As New TestHost
-            Save(host, Sample("Schild"))
+            TemplateListTests.SaveTemplate(host, Sample("Schild"))
             Dim ts = host.Open()
             Edit(host, ts, "Schild", Sub(ed)
                                          Dim doc = CType(ed.trvDoc.Nodes(0).Tag, SerienDruckDokument)
@@ -159,7 +153,7 @@ Public Class EditorTests
     <Fact>
     Public Sub Image_of_a_field_is_saved_as_png_and_cleared()
         Using host As New TestHost
-            Save(host, Sample("Schild"))
+            TemplateListTests.SaveTemplate(host, Sample("Schild"))
             Dim ts = host.Open()
             Dim png = Path.Combine(host.Root, "bild.png")
             Edit(host, ts, "Schild", Sub(ed)
@@ -183,8 +177,8 @@ Public Class EditorTests
     <Fact>
     Public Sub Document_rename_to_an_existing_invalid_or_blank_name_keeps_the_editor_open()
         Using host As New TestHost
-            Save(host, New SerienDruckDokument With {.Name = "Tuer"})
-            Save(host, New SerienDruckDokument With {.Name = "Flur"})
+            TemplateListTests.SaveTemplate(host, New SerienDruckDokument With {.Name = "Tuer"})
+            TemplateListTests.SaveTemplate(host, New SerienDruckDokument With {.Name = "Flur"})
             Dim ts = host.Open()
             Edit(host, ts, "Tuer", Sub(ed)
                                        For Each n In {"Flur", "a/b", "  "}
@@ -227,7 +221,7 @@ Public Class EditorTests
         Using host As New TestHost
             Dim doc = Sample("Schild")
             doc.Elements("TITEL").TextExpr = "vb:Return ""A"""
-            Save(host, doc)
+            TemplateListTests.SaveTemplate(host, doc)
             Dim ts = host.Open()
             Dim shown As New List(Of String)
             Edit(host, ts, "Schild", Sub(ed)
@@ -314,10 +308,10 @@ Public Class EditorTests
             Assert.Null(EResMan.Ressources)
             Resources(host, ts, Sub(fr) Assert.Equal({"Alt", "Neu"}, ResNames(fr)))
             TemplateListTests.Item(ts, "Schild").Selected = True
-            ts.cmdPrint.PerformClick()
+            Dim prn = PrintTests.Drucken(ts, "Schild")
             Dim neu = CType(EResMan.Ressources("Neu"), EResImage).Image
             Assert.Equal(New Size(30, 20), neu.Size)
-            Application.OpenForms.Cast(Of Form).First(Function(f) TypeOf f.Controls(0) Is TSAusgabe).Close()
+            prn.ParentForm.Close()
             Assert.Null(EResMan.Ressources)
             Assert.Empty(host.Messages)
         End Using

@@ -18,9 +18,7 @@ Public Class PrintTests : Implements IDisposable
 
     Private Shared Function Open(host As TestHost, ParamArray docs As SerienDruckDokument()) As TSMain
         For Each doc In docs
-            Using s As New FileStream(Path.Combine(host.TemplateFolder, doc.Name & ".xml"), FileMode.Create)
-                DocumentHelper.SerializeAndCompressData(s, doc)
-            End Using
+            TemplateListTests.SaveTemplate(host, doc)
         Next
         Return host.Open()
     End Function
@@ -30,7 +28,7 @@ Public Class PrintTests : Implements IDisposable
     End Function
 
     ''' <summary>Selects the template and clicks "Drucken"; returns the print dialog's control.</summary>
-    Private Shared Function Drucken(ts As TSMain, name As String) As TSAusgabe
+    Friend Shared Function Drucken(ts As TSMain, name As String) As TSAusgabe
         TemplateListTests.Item(ts, name).Selected = True
         ts.cmdPrint.PerformClick()
         Application.DoEvents()

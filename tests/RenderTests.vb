@@ -30,18 +30,15 @@ Public Class RenderTests
     Private Shared Sub WithPrintDialog(host As TestHost, rkvId As String, work As Action(Of DataTable))
         TemplateListTests.SaveTemplate(host, "Schild")
         Dim ts = host.Open()
-        TemplateListTests.Item(ts, "Schild").Selected = True
-        ts.cmdPrint.PerformClick()
-        Dim dlg = CType(GetType(TSMain).GetField("m_PrintDlg", F).GetValue(ts), Form)
+        Dim ta = PrintTests.Drucken(ts, "Schild")
         Try
-            Dim ta = CType(dlg.Controls(0), TSAusgabe)
             ta.cmdQueryData.PerformClick()
             Dim all = CType(GetType(TSAusgabe).GetField("m_dtRaum", F).GetValue(ta), DataTable)
             Dim dt = all.Clone
             dt.ImportRow(all.Select("RKV_ID='" & rkvId & "'").Single)
             work(dt)
         Finally
-            dlg.Close()
+            ta.ParentForm.Close()
         End Try
     End Sub
 

@@ -193,11 +193,8 @@ Public Class RoomDesignationTests
         Using host As New TestHost
             TemplateListTests.SaveTemplate(host, "Druck")
             Dim ts = host.Open()
-            TemplateListTests.Item(ts, "Druck").Selected = True
-            ts.cmdPrint.PerformClick()
-            Dim dlg = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Controls.OfType(Of TSAusgabe).Any())
+            Dim ausgabe = PrintTests.Drucken(ts, "Druck")
             Try
-                Dim ausgabe = dlg.Controls.OfType(Of TSAusgabe).Single()
                 Dim sel = GetType(TSAusgabe).GetField("m_SelectedElementsSQLIn", BindingFlags.NonPublic Or BindingFlags.Instance)
                 SelectRooms(host, R1, R3)
                 Assert.Equal("'" & R1 & "','" & R3 & "'", sel.GetValue(ausgabe))
@@ -206,7 +203,7 @@ Public Class RoomDesignationTests
                 Assert.Equal("", sel.GetValue(ausgabe))
                 Assert.False(ausgabe.optSel.Enabled)
             Finally
-                dlg.Close()
+                ausgabe.ParentForm.Close()
             End Try
         End Using
     End Sub

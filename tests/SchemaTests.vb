@@ -35,14 +35,8 @@ Public Class SchemaTests
     ''' <summary>Opens the print dialog of the template (a new empty one by default) in schema mode.</summary>
     Private Shared Function OpenSchemaPrint(host As TestHost, Optional doc As SerienDruckDokument = Nothing) As TSAusgabe
         If doc Is Nothing Then doc = New SerienDruckDokument With {.Name = "Druck"}
-        Using s As New FileStream(Path.Combine(host.TemplateFolder, doc.Name & ".xml"), FileMode.Create)
-            Documents.DocumentHelper.SerializeAndCompressData(s, doc)
-        End Using
-        Dim ts = host.Open()
-        TemplateListTests.Item(ts, doc.Name).Selected = True
-        ts.cmdPrint.PerformClick()
-        Application.DoEvents()
-        Dim pr = Application.OpenForms.Cast(Of Form).SelectMany(Function(f) f.Controls.OfType(Of TSAusgabe)).First()
+        TemplateListTests.SaveTemplate(host, doc)
+        Dim pr = PrintTests.Drucken(host.Open(), doc.Name)
         pr.optSchema.Checked = True
         Return pr
     End Function

@@ -6,8 +6,11 @@ Imports TORTERIO.BLL.Documents
 Public Class TemplateListTests
 
     Friend Shared Sub SaveTemplate(host As TestHost, name As String, Optional beschreibung As String = "", Optional version As String = "")
-        Dim doc As New SerienDruckDokument With {.Name = name, .Beschreibung = beschreibung, .Version = version}
-        Using s As New FileStream(Path.Combine(host.TemplateFolder, name & ".xml"), FileMode.Create)
+        SaveTemplate(host, New SerienDruckDokument With {.Name = name, .Beschreibung = beschreibung, .Version = version})
+    End Sub
+
+    Friend Shared Sub SaveTemplate(host As TestHost, doc As SerienDruckDokument)
+        Using s As New FileStream(Path.Combine(host.TemplateFolder, doc.Name & ".xml"), FileMode.Create)
             DocumentHelper.SerializeAndCompressData(s, doc)
         End Using
     End Sub

@@ -1,12 +1,7 @@
 #!/usr/bin/env bash
 # Builds everything and runs all tests against a fresh database and the PDF printer queue.
 set -eu
-cd "$(dirname "$0")/.."
-export TORTERIO_PGPORT=${TORTERIO_PGPORT:-55432}
-dotnet build GarlaRen.sln -v q -nologo
-bash stubs/db/start.sh
-bash stubs/cups.sh
-export MONO_IOMAP=all
+source "$(dirname "$0")/../stubs/setup.sh"
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 rc=0
 xvfb-run -a mono "$runner" tests/bin/Debug/net48/GarlaRen.Tests.dll -noshadow -parallel none -xml /tmp/garlaren-tests-$TORTERIO_PGPORT.xml "$@" || rc=$?
