@@ -110,7 +110,7 @@ Partial Public Class TSAusgabe
             SQL = SQL.Replace("@flnormID", cbNorm.SelectedValue)
 
             'Flächenversion für das Gebäude holen
-            Dim strFLVers As String = "select * from t_fm_version where ber_id = 3 and bestand <>0 and rkv_id='" & m_ObjIds(0).Substring(0, 6) & "'"
+            Dim strFLVers As String = "select * from t_fm_version where ber_id = 3 and bestand <>0 and rkv_id='" & If(m_ObjIds.Length > 0, m_ObjIds(0).Substring(0, 6), "") & "'"
             Dim dtFLVers As DataTable = m_datasource.RunQuery(strFLVers)
             If dtFLVers.Rows.Count > 0 Then
                 SQL = SQL.Replace("@flVersID", dtFLVers.Rows(0)("id"))

@@ -525,6 +525,7 @@ Partial Class TSAusgabe
         '
         'colBez
         '
+        Me.colBez.DataPropertyName = "bez"
         Me.colBez.HeaderText = "Bezeichnung"
         Me.colBez.Name = "colBez"
         Me.colBez.ReadOnly = True

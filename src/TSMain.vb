@@ -682,6 +682,8 @@ CType(formatter.Deserialize(_stream), Dictionary(Of String, EResBase))
                 Me.lookupBez4.SelectedValue = b4
                 Me.lookupBez5.SelectedValue = b5
                 Me.cmbRoomColor.SelectedValue = colorId
+                ' -1 is no colour. On Mono a bound combo answers the first -1 with its first item, so it is cleared again.
+                If colorId = -1 Then Me.cmbRoomColor.SelectedIndex = -1
             End If
         Catch ex As Exception
             MsgBox("Fehler beim laden der Raumbezichnungen." & vbNewLine & ex.Message, MsgBoxStyle.Critical, "Raumbezeichnungen...")

@@ -9,8 +9,7 @@ Partial Public Class TSbearbeiten
     ' Eigenschaften
     Private m_Doc As SerienDruckDokument
     ''' <summary>
-    ''' Set only by grid edits and deletions. Adding or renaming a field does not set it, and
-    ''' nothing here resets it.
+    ''' Set by grid edits and by adding, renaming and deleting a field. Nothing here resets it.
     ''' </summary>
     Private m_PropertyChanged As Boolean = False
 
@@ -189,6 +188,8 @@ Partial Public Class TSbearbeiten
             x = [Enum].Parse(GetType(SeriesPrintElementTypeEnum), Me.cmbElementtype.Text)
 
             Me.m_Doc.AddElement(Me.txtElemName.Text, x)
+            ' Objekt verändert --> Handling für Closing
+            Me.m_PropertyChanged = True
 
             ' Die Änderungen aktiv halten (Neu-Zeichnen)
             Me.RefreshTree()
@@ -325,6 +326,8 @@ Partial Public Class TSbearbeiten
 
             ' Das selectierte Node mit den aktuell veränderten Elementen verwenden
             prgObject.SelectedObject = e.Node.Tag
+            ' Objekt verändert --> Handling für Closing
+            Me.m_PropertyChanged = True
 
         Else
             ' Das Editieren abblocken

@@ -151,6 +151,21 @@ Public Class EditorTests
     End Sub
 
     <Fact>
+    Public Sub A_field_only_added_or_only_renamed_is_saved_on_close()
+        Using host As New TestHost
+            TemplateListTests.SaveTemplate(host, Sample("Schild"))
+            Dim ts = host.Open()
+            Edit(host, ts, "Schild", Sub(ed)
+                                         ed.txtElemName.Text = "Extra"
+                                         ed.cmdAdd.PerformClick()
+                                     End Sub)
+            Assert.Contains("EXTRA", Load(host, "Schild").Elements.Keys)
+            Edit(host, ts, "Schild", Sub(ed) Rename(ed, Node(ed, "Versatz"), "Versatz2"))
+            Assert.Equal({"BLOCK", "EXTRA", "LOGO", "RAHMEN", "TITEL", "VERSATZ2"}, Load(host, "Schild").Elements.Keys.OrderBy(Function(k) k).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Image_of_a_field_is_saved_as_png_and_cleared()
         Using host As New TestHost
             TemplateListTests.SaveTemplate(host, Sample("Schild"))

@@ -63,7 +63,7 @@ Public Class PrintTests : Implements IDisposable
     End Function
 
     ''' <summary>Clicks "Vorschau"; returns the preview's page count and whether its first page shows ink (-1: no preview).</summary>
-    Private Shared Function Preview(host As TestHost, dlg As TSAusgabe, Optional ByRef inked As Boolean = False) As Integer
+    Friend Shared Function Preview(host As TestHost, dlg As TSAusgabe, Optional ByRef inked As Boolean = False) As Integer
         Dim pages As Integer = -1, ink As Boolean
         host.Dialogs.Enqueue(Sub(f)
                                  Dim infos As PreviewPageInfo() = Nothing
@@ -170,6 +170,14 @@ Public Class PrintTests : Implements IDisposable
             Assert.Equal("Keine Liegenschafts- oder Objektdaten in der aktuellen Zeichnung gefunden!", dlg.lblDataInfo.Text)
             Assert.Contains("Keine Liegenschafts- oder Objektdaten", dlg.ParentForm.Text)
             Assert.False(dlg.cbObjekte.Enabled OrElse dlg.cmdQueryData.Enabled OrElse dlg.cmdPreview.Enabled OrElse dlg.cmdErstellen.Enabled OrElse dlg.optGes.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Objects_grid_shows_the_objects_designation()
+        Using host As New TestHost
+            Dim dlg = OpenPrint(host, Sign("Tuer"))
+            Assert.Equal("Hauptgebäude Nordstraße 1", dlg.dgObjekte.Rows(0).Cells(dlg.colBez.Name).FormattedValue)
         End Using
     End Sub
 

@@ -135,6 +135,28 @@ Public Class RoomDesignationTests
     End Sub
 
     <Fact>
+    Public Sub A_room_without_colour_shows_no_colour_and_saves_none()
+        Using host As New TestHost
+            Try
+                Reset(host)
+                AddRow(host, R2, "A", DBNull.Value, DBNull.Value, DBNull.Value, 2)
+                Dim ts = host.Open()
+                SelectRooms(host, R1)
+                Assert.Equal("", ts.cmbRoomColor.Text)
+                SelectRooms(host, R2)
+                Assert.Equal("Grün", ts.cmbRoomColor.Text)
+                SelectRooms(host, R1)
+                Assert.Equal("", ts.cmbRoomColor.Text)
+                ts.txtRBez.Text = "Lager"
+                ts.cmdRBezSave.PerformClick()
+                Assert.True(IsDBNull(Row(host, R1)("color_id")))
+            Finally
+                Reset(host)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Save_delete_and_load_failures_show_their_messages()
         Using host As New TestHost
             Dim ts = host.Open()

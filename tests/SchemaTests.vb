@@ -247,6 +247,17 @@ Public Class SchemaTests
     End Sub
 
     <Fact>
+    Public Sub Print_by_schema_runs_on_a_drawing_without_property_data()
+        Using host As New TestHost(New Dictionary(Of String, String) From {{"Floors", ""}})
+            Dim pr = OpenSchemaPrint(host)
+            pr.cbObjekte.SelectedValue = 1
+            pr.cmdQueryData.PerformClick()
+            Assert.Equal(SchemaRooms(host, 1), Rooms(pr))
+            Assert.Equal(3, PrintTests.Preview(host, pr))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Property_assignment_shows_stored_nodes_and_stores_the_ticked_ones()
         Using host As New TestHost
             TemplateListTests.SaveTemplate(host, "Zuweisung")
