@@ -64,8 +64,8 @@ Public Class FSchemaAdd
             cmdSave.Enabled = False
 
         Catch ex As Exception
-            ' Errors here are only logged, and Save stays enabled.
-            TORTERIO.LogHandler.LogError(GetType(FSchemaAdd), "Fehler beim Speichern", ex)
+            ' Errors are shown, and Save stays enabled.
+            TORTERIO.LogHandler.ShowError(GetType(FSchemaAdd), "Fehler beim Speichern" & vbNewLine & ex.Message, ex)
         End Try
     End Sub
 

@@ -678,8 +678,9 @@ Public Class SerienDruckDokument
                 Dim rect As New RectangleF(x, y, tElem.RgnSize.Width / m_ScaleX, 4000)
                 Dim tStrFormat As StringFormat = StringFormat.GenericDefault
                 If tElem.DrawTextBackground Then
-                    Dim rected2 = New RectangleF(rect.X - tElem.RgnBorderWidth, rect.Y, rect.Width + tElem.RgnBorderWidth * 2, rect.Height)
-                    g.FillRectangle(New System.Drawing.SolidBrush(tElem.RgnFillColor), rect)
+                    ' The background covers the wrapped lines, widened by the border width on each side.
+                    Dim rected2 = New RectangleF(rect.X - tElem.RgnBorderWidth, rect.Y, rect.Width + tElem.RgnBorderWidth * 2, g.MeasureString(line, tfont, rect.Size, tStrFormat).Height)
+                    g.FillRectangle(New System.Drawing.SolidBrush(tElem.RgnFillColor), rected2)
                 End If
                 g.DrawString(line, tfont, New System.Drawing.SolidBrush(tElem.TextColor), rect, tStrFormat)
             End If
@@ -839,7 +840,9 @@ Public Class SerienDruckDokument
                         ' mm.
                         tElem.XPos = depElem.XPos + measuredSize.Width * m_ScaleX
                     Case AlignmentEnum.Rechts
-                        tElem.XPos = measuredSize.Width * m_ScaleX
+                        ' Mirrors Links for right-aligned text: the element ends where the
+                        ' dependency's text begins, its width before the dependency's XPos.
+                        tElem.XPos = depElem.XPos - measuredSize.Width * m_ScaleX
                     Case AlignmentEnum.Oben
                         If m_DicYpos IsNot Nothing AndAlso m_DicYpos.ContainsKey(tElem.Name) Then
                             tElem.YPos = m_DicYpos(tElem.Name).YPos

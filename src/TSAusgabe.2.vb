@@ -453,9 +453,9 @@ Partial Public Class TSAusgabe
             If dtAbts IsNot Nothing AndAlso dtAbts.Rows.Count > 0 Then
                 For Each dr As DataRow In dtAbts.Rows
                     ' Each ID is appended together with ", " so that Contains can skip values
-                    ' already in the list.
-                    If Not abids.Contains(dr("ID") & ", ") Then abids &= dr("ID") & ", "
-                    If Not abids.Contains(dr("ABIDS") & ", ") Then abids &= dr("ABIDS") & ", "
+                    ' already in the list; the leading ", " keeps 2 from matching the end of 12.
+                    If Not (", " & abids).Contains(", " & dr("ID") & ", ") Then abids &= dr("ID") & ", "
+                    If Not (", " & abids).Contains(", " & dr("ABIDS") & ", ") Then abids &= dr("ABIDS") & ", "
                 Next
             End If
 

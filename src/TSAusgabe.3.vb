@@ -97,7 +97,7 @@ Partial Public Class TSAusgabe
             Else
 
                 For Each dr As DataGridViewRow In dgObjekte.Rows
-                    If Not VersID.Contains(dr.Cells(colCBVers.Name).Value.ToString) Then
+                    If Not ("," & VersID).Contains("," & dr.Cells(colCBVers.Name).Value.ToString & ",") Then
                         VersID += dr.Cells(colCBVers.Name).Value.ToString & ","
                     End If
                 Next

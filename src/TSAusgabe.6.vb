@@ -202,6 +202,10 @@ Partial Public Class TSAusgabe
             LogHandler.ShowError(GetType(TSAusgabe), "Fehler beim Darstellen der Türschilder!" & vbCrLf & x.Message, "Türschilder...", x)
             e.HasMorePages = False
             e.Cancel = True
+            ' A failed job resets as the last page does, so the next job rebuilds its data.
+            Me.m_PageCount = 1
+            Me.m_PrintPreview = False
+            RaumData = Nothing
         End Try
     End Sub
 

@@ -102,13 +102,14 @@ Public Class TSAusgabeEdit
 
     Private Sub cmdSave_Click(sender As System.Object, e As System.EventArgs) Handles cmdSave.Click
         Try
-            Dim dlg As New SaveFileDialog
-            dlg.Filter = "XML-Daten|*.xml"
-            If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-                CType(dgAusgabe.DataSource, DataTable).WriteXml(dlg.FileName)
-            End If
+            Using dlg As New SaveFileDialog
+                dlg.Filter = "XML-Daten|*.xml"
+                If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                    CType(dgAusgabe.DataSource, DataTable).WriteXml(dlg.FileName)
+                End If
+            End Using
         Catch ex As Exception
-
+            TORTERIO.LogHandler.ShowError(GetType(TSAusgabeEdit), "Fehler beim Speichern der Daten " & vbNewLine & ex.Message, ex)
         End Try
 
     End Sub
@@ -124,18 +125,20 @@ Public Class TSAusgabeEdit
 
     Private Sub cmdLoad_Click(sender As System.Object, e As System.EventArgs) Handles cmdLoad.Click
         Try
-            ' The rows are cleared before the dialog opens, so cancelling leaves an empty table.
-            m_dtRaum.Rows.Clear()
-
-            Dim dlg As New OpenFileDialog
-            dlg.Filter = "XML-Daten|*.xml"
-            If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-                Dim tabelle = CType(dgAusgabe.DataSource, DataTable)
-                ' ReadXml fills the existing table, so the file has to fit its columns.
-                tabelle.ReadXml(dlg.FileName)
-                dgAusgabe.DataSource = tabelle
-                spalte_umbenennen()
-            End If
+            Using dlg As New OpenFileDialog
+                dlg.Filter = "XML-Daten|*.xml"
+                If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                    Dim tabelle = CType(dgAusgabe.DataSource, DataTable)
+                    ' The file is read into an empty copy of the table, so it has to fit its columns.
+                    ' The rows are replaced only once it has been read.
+                    Dim gelesen = tabelle.Clone
+                    gelesen.ReadXml(dlg.FileName)
+                    m_dtRaum.Rows.Clear()
+                    tabelle.Merge(gelesen)
+                    dgAusgabe.DataSource = tabelle
+                    spalte_umbenennen()
+                End If
+            End Using
 
         Catch ex As Exception
 
@@ -162,7 +165,7 @@ Public Class TSAusgabeEdit
         Try
             For Each dgrow As DataGridViewRow In dgAusgabe.Rows
                 ' Every row needs an AUSWAHL cell, or the loop stops at the first error.
-                If dgrow.Cells("AUSWAHL").Value = True Then
+                If Not IsDBNull(dgrow.Cells("AUSWAHL").Value) AndAlso dgrow.Cells("AUSWAHL").Value = True Then
                     dgrow.Cells("AUSWAHL").Value = False
                 Else
                     dgrow.Cells("AUSWAHL").Value = True

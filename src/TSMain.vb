@@ -152,6 +152,8 @@ Public Class TSMain : Inherits AbstractPlugInUC
     End Sub
 
     Private Sub LoadHeader()
+        ' A reload (after a copy) keeps the header it already has.
+        If Me.panTop.Controls.OfType(Of PlugInLib.ucHeader).Any Then Exit Sub
         Dim header As New PlugInLib.ucHeader
         Me.panTop.Controls.Add(header)
         header.Title = "Türschilder"
@@ -315,8 +317,9 @@ Handles cmdEdit.Click
             curr.SubItems("BESCHR").Text = doc.Beschreibung
             curr.SubItems("DATUM").Text = doc.Datum
             curr.SubItems("VERSION").Text = doc.Version
-            If File.Exists(doc.Name) Then
-                File.Delete(doc.Name)
+            ' The file under the name the editor opened with goes; the document is saved under its name.
+            If File.Exists(Path.Combine(m_RootPath, doc.Name_alt & ".xml")) Then
+                File.Delete(Path.Combine(m_RootPath, doc.Name_alt & ".xml"))
             End If
             SaveDocument(doc)
             doc = Nothing
@@ -325,7 +328,9 @@ Handles cmdEdit.Click
     End Sub
 
     Private Sub cmdAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
-        If CheckInvalidPathChars(txtElemName.Text) Then
+        If CheckInvalidPathChars(txtElemName.Text) AndAlso File.Exists(Path.Combine(m_RootPath, txtElemName.Text & ".xml")) Then
+            MsgBox("Name ist bereits vorhanden", MsgBoxStyle.Critical)
+        ElseIf CheckInvalidPathChars(txtElemName.Text) Then
             Dim doc As New SerienDruckDokument
             doc.Name = txtElemName.Text
             Dim lstElem As ListViewItem = Me.lstDoc.Items.Add(doc.Name, doc.Name, "")
@@ -755,6 +760,8 @@ CType(formatter.Deserialize(_stream), Dictionary(Of String, EResBase))
 #Region "Dokumente"
     Private Sub LoadStrukturDokumente()
         Try
+            ' A reload (after a copy) keeps the columns it already has.
+            If Me.dgDokumente.Columns.Contains("colBezeichnung") Then Exit Sub
             TORTERIO.BLL.FMCommon.AddLinkColumnToDG(Me.dgDokumente, "colBezeichnung", "Bezeichnung", "bezeichnung", 250, DataGridViewAutoSizeColumnsMode.Fill, True, True)
             TORTERIO.BLL.FMCommon.AddTextboxColumnToDG(Me.dgDokumente, "colAZ", "AZ", "az", 100, 100, DataGridViewAutoSizeColumnsMode.None, True, True)
             TORTERIO.BLL.FMCommon.AddTextboxColumnToDG(Me.dgDokumente, "colDatumVertrag", "Datum", "datum_vertrag", 80, 100, DataGridViewAutoSizeColumnsMode.None, True, True)

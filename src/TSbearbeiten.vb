@@ -105,6 +105,9 @@ Partial Public Class TSbearbeiten
     Private Sub RefreshTree()
         ' Baum leeren...
         Me.trvDoc.Nodes.Clear()
+        ' No node is selected after the rebuild, so there is nothing to delete or clear.
+        Me.cmdDelete.Enabled = False
+        Me.cmdClearImage.Enabled = False
         ' Die Elemente des Baums sollen nun nicht mehr manuell titilierbar sein
         Me.trvDoc.LabelEdit = False
         ' Dem Baum wird mit der Bezeichnung des Docs und dem bekannten Objekt hinzugefügt.
@@ -313,7 +316,8 @@ Partial Public Class TSbearbeiten
     ''' </summary>
     Private Sub trvDoc_AfterLabelEdit(sender As Object, e As NodeLabelEditEventArgs) Handles trvDoc.AfterLabelEdit
         ' Überprüfen, ob ein Text eingegeben wurde und ob kein bestehender Name gewählt wurde.
-        If e.Label IsNot Nothing AndAlso Not Me.m_Doc.Elements.ContainsKey(e.Label.ToUpper) AndAlso Trim(e.Label) <> String.Empty Then
+        ' Only fields are renamed here; the root node stands for the document.
+        If TypeOf e.Node.Tag Is SerienDruckElement AndAlso e.Label IsNot Nothing AndAlso Not Me.m_Doc.Elements.ContainsKey(e.Label.ToUpper) AndAlso Trim(e.Label) <> String.Empty Then
             ' The duplicate check uses the upper-cased label, the same form used as element key on
             ' delete. Names that differ only in case therefore collide, and so does the field's
             ' own name written in another case.
@@ -369,6 +373,13 @@ Partial Public Class TSbearbeiten
         Me.m_PropertyChanged = True
     End Sub
 #End Region
+
+    ''' <summary>
+    ''' A right click selects the node under the mouse, so its context menu acts on that node.
+    ''' </summary>
+    Private Sub trvDoc_MouseDown(sender As Object, e As MouseEventArgs) Handles trvDoc.MouseDown
+        If e.Button = MouseButtons.Right AndAlso Me.trvDoc.GetNodeAt(e.X, e.Y) IsNot Nothing Then Me.trvDoc.SelectedNode = Me.trvDoc.GetNodeAt(e.X, e.Y)
+    End Sub
 
     Private Sub mnuSaveImageAs_Click(sender As Object, e As EventArgs) Handles mnuSaveImageAs.Click
 

@@ -132,6 +132,9 @@ Public Class EditorTests
                                          Rename(ed, Node(ed, "Titel"), "logo")
                                          Rename(ed, Node(ed, "Titel"), "")
                                          Assert.Equal("Titel", titel.Name)
+                                         ' the root stands for the document: its label is refused like an invalid name
+                                         Rename(ed, ed.trvDoc.Nodes(0), "Tuer")
+                                         Assert.Equal("Schild", doc.Name)
                                          Rename(ed, Node(ed, "Titel"), "Kopf")
                                          Assert.Equal("Kopf", titel.Name)
                                          Assert.Same(titel, doc.Elements("KOPF"))
@@ -140,12 +143,15 @@ Public Class EditorTests
                                          host.Answers.Enqueue(DialogResult.No)
                                          ed.cmdDelete.PerformClick()
                                          Assert.True(doc.Elements.ContainsKey("KOPF"))
+                                         ed.trvDoc.SelectedNode = Node(ed, "Kopf")
                                          ed.cmdDelete.PerformClick()
                                          Assert.False(doc.Elements.ContainsKey("KOPF"))
                                          Assert.Null(Node(ed, "Kopf"))
+                                         ' nothing is selected in the rebuilt tree, so a second click deletes nothing
+                                         ed.cmdDelete.PerformClick()
                                      End Sub)
             Dim renamed = "Der Name des Elements war nicht gültig oder es ist bereits vorhanden!", ask = "Wollen Sie das Seriendruckelement wirklich löschen?"
-            Assert.Equal({renamed, renamed, ask, ask}, host.Messages)
+            Assert.Equal({renamed, renamed, renamed, ask, ask}, host.Messages)
             Assert.Equal({"BLOCK", "LOGO", "RAHMEN", "VERSATZ"}, Load(host, "Schild").Elements.Keys.OrderBy(Function(k) k).ToArray())
         End Using
     End Sub
@@ -174,7 +180,12 @@ Public Class EditorTests
             Edit(host, ts, "Schild", Sub(ed)
                                          Dim logo = Node(ed, "Logo")
                                          Assert.Same(ed.cmnuImageNode, logo.ContextMenuStrip)
-                                         ed.trvDoc.SelectedNode = logo
+                                         ' a right click on the image field selects it, though the root was selected
+                                         ed.trvDoc.SelectedNode = ed.trvDoc.Nodes(0)
+                                         ed.trvDoc.ExpandAll()
+                                         Dim at = New Point(logo.Bounds.X + 5, logo.Bounds.Y + logo.Bounds.Height \ 2)
+                                         GetType(Control).GetMethod("OnMouseDown", Flags).Invoke(ed.trvDoc, {New MouseEventArgs(MouseButtons.Right, 1, at.X, at.Y, 0)})
+                                         Assert.Same(logo, ed.trvDoc.SelectedNode)
                                          host.Dialogs.Enqueue(FileDialog(png))
                                          ed.mnuSaveImageAs.PerformClick()
                                          ed.cmdClearImage.PerformClick()

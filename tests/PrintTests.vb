@@ -162,6 +162,18 @@ Public Class PrintTests : Implements IDisposable
             Assert.Equal(3, dlg.cbAbteilungen.Items.Count)
             Assert.Equal("0.01,0.02", Query(dlg))
         End Using
+        ' a department id that ends another one (1 after the user's 11) is listed too
+        Using host As New TestHost(New Dictionary(Of String, String) From {{"Right.Tuerschilder.GroupLevel", "600"}})
+            Dim ds = host.DataSource()
+            ds.ExcecuteNonQuery("INSERT INTO t_fm_abteilung VALUES (11, 1, 'Z11', 'Z 11', 'Abteilung Recht', 'Direktion Verwaltung', '100001-001')")
+            ds.ExcecuteNonQuery("UPDATE t_fm_belegpers SET abt_id = 11 WHERE pnr = '10001' AND abt_id = 1")
+            Try
+                Assert.Contains("|1=Abteilung Zentrale Dienste", Depts(OpenPrint(host, Sign("Tuer"))))
+            Finally
+                ds.ExcecuteNonQuery("UPDATE t_fm_belegpers SET abt_id = 1 WHERE pnr = '10001' AND abt_id = 11")
+                ds.ExcecuteNonQuery("DELETE FROM t_fm_abteilung WHERE id = 11")
+            End Try
+        End Using
         Using host As New TestHost(New Dictionary(Of String, String) From {{"Right.Tuerschilder.GroupLevel", "700"}, {"User.ID", "2"}})
             Assert.Equal("-2=Keine Abteilungen gefunden", Depts(OpenPrint(host, Sign("Tuer"))))
         End Using
@@ -246,6 +258,13 @@ Public Class PrintTests : Implements IDisposable
             dlg.dgObjekte.Rows(0).Cells(dlg.colCBVers.Name).Value = 4
             Query(dlg)
             Assert.Equal({"1", "3"}, {"0.01", "0.02"}.Select(Function(t) Room(dlg, t)("PERSCNT").ToString))
+            ' a second row whose version id ends the first row's (4 after 34) counts as well
+            Dim objs = CType(dlg.dgObjekte.DataSource, DataTable)
+            objs.ImportRow(objs.Rows(0))
+            dlg.dgObjekte.Rows(0).Cells(dlg.colCBVers.Name).Value = 34
+            dlg.dgObjekte.Rows(1).Cells(dlg.colCBVers.Name).Value = 4
+            Query(dlg)
+            Assert.Equal({"1", "3"}, {"0.01", "0.02"}.Select(Function(t) Room(dlg, t)("PERSCNT").ToString))
             dlg.ParentForm.Close()
 
             dlg = Drucken(ts, "Zwei")
@@ -287,6 +306,17 @@ Public Class PrintTests : Implements IDisposable
             dlg.cmdQueryData.PerformClick()
             Assert.Equal(-1, Preview(host, dlg))
             Assert.Equal({"Der ausgewählte Filter ergab keine Daten, Vorschau kann nicht angezeigt werden!"}, host.Messages)
+            ' a print that fails on its first page (an alignment to no element) leaves no rows or page count to the next job
+            dlg.chkFilterChanges.Checked = False
+            Dim doc = CType(GetType(TSAusgabe).GetField("m_Doc", NonPub).GetValue(dlg), SerienDruckDokument)
+            Dim nr = doc.Elements.Values.First(Function(e) e.Name = "Nr")
+            nr.Alignment = AlignmentEnum.Links
+            dlg.cmdErstellen.PerformClick()
+            Assert.StartsWith("Fehler beim Darstellen der Türschilder!", host.Messages.Last)
+            nr.Alignment = AlignmentEnum.keine
+            doc.Rows = 1
+            doc.Cols = 1
+            Assert.Equal(12, Preview(host, dlg))
         End Using
     End Sub
 
@@ -411,6 +441,12 @@ Public Class PrintTests : Implements IDisposable
             seen.Clear()
             host.Dialogs.Enqueue(Sub(f)
                             Dim ed = CType(f, TSAusgabeEdit), dt = CType(ed.dgAusgabe.DataSource, DataTable)
+                            ' a cancelled load and a save that cannot write keep the rows; the failed save says so
+                            host.Dialogs.Enqueue(Sub(sf) sf.Close())
+                            ed.cmdLoad.PerformClick()
+                            host.Dialogs.Enqueue(Sub(sf) ChooseFile(sf, Path.Combine(xml, "neu.xml")))
+                            ed.cmdSave.PerformClick()
+                            seen.Add(chosen(dt))
                             ed.cmdDel.PerformClick()
                             seen.Add(chosen(dt))
                             host.Dialogs.Enqueue(Sub(sf) ChooseFile(sf, xml))
@@ -419,9 +455,9 @@ Public Class PrintTests : Implements IDisposable
                             ed.cmdClose.PerformClick()
                         End Sub)
             dlg.cmdEdit.PerformClick()
-            Assert.Equal({"0/0", "12/7 Personenanzahl"}, seen)
+            Assert.Equal({"12/7", "0/0", "12/7 Personenanzahl"}, seen)
             Assert.Equal(7, Preview(host, dlg))
-            Assert.Empty(host.Messages)
+            Assert.StartsWith("Fehler beim Speichern der Daten", host.Messages.Single())
         End Using
     End Sub
 

@@ -211,7 +211,8 @@ Public Class RenderTests
             Dim a0 = Ink(pic, Black), b0 = Ink(pic, Red)
             Assert.InRange(b0.Left - a0.Right, 0, 3)
             pic = Draw(sign(AlignmentEnum.Rechts, "", "Arial"), dt)
-            Assert.InRange(Ink(pic, Red).Left - (a0.Right - Px(10)), 0, 3)
+            ' Rechts: the element ends where A begins, A's width before A's position.
+            Assert.InRange(Ink(pic, Red).Left - (2 * Px(10) - a0.Right), 0, 3)
             Dim doc = sign(AlignmentEnum.Oben, "", "Arial")
             pic = Draw(doc, dt)
             Assert.Equal(a0.Left, Ink(pic, Red).Left)
@@ -223,6 +224,21 @@ Public Class RenderTests
             Assert.InRange(Ink(Draw(sign(AlignmentEnum.Links, "Mono.ttf", "Arial"), dt), Red).Left, mono - 2, mono + 2)
             Assert.Equal(b0.Left, Ink(Draw(sign(AlignmentEnum.Links, "Fehlt.ttf", "Arial"), dt), Red).Left)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub Text_background_in_a_region_covers_the_wrapped_text_and_the_border_margin()
+        Dim doc As New SerienDruckDokument With {.Width = 100, .Height = 50}
+        Dim e = Add(doc, "A", T.Text, 10, 20)
+        e.Text = "Zimmer"
+        e.RgnSize = New SizeF(40, 0)
+        e.DrawTextBackground = True
+        e.RgnFillColor = Color.Yellow
+        e.RgnBorderWidth = 3
+        Dim r = Ink(Draw(doc, Rooms("RAUMNR=R1")), Function(c) c.ToArgb = Color.Yellow.ToArgb)
+        Assert.Equal(Px(10) - 3, r.Left)
+        Assert.InRange(r.Right, Px(50) + 2, Px(50) + 4)
+        Assert.InRange(r.Height, 10, Px(10))
     End Sub
 
     <Fact>

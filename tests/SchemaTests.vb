@@ -84,9 +84,23 @@ Public Class SchemaTests
                                            Assert.True(a.cmdSave.Enabled)
                                            a.cmdSave.PerformClick()
                                            TestHost.CellClick(a.dgSchema, a.dgSchema.Columns("colDelete").Index, Col(a.dgSchema, "colName").ToList.IndexOf("Weg damit"))
+                                           ' a save the database refuses is reported and can be repeated
+                                           Dim sued = a.dgSchema.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("colName").Value) = "Flur Süd")
+                                           sued.Cells("colName").Value = "Flur West"
+                                           Query(host, "ALTER TABLE t_ts_schema RENAME TO t_ts_schema_weg; SELECT 1")
+                                           Try
+                                               a.cmdSave.PerformClick()
+                                           Finally
+                                               Query(host, "ALTER TABLE t_ts_schema_weg RENAME TO t_ts_schema; SELECT 1")
+                                           End Try
+                                           Assert.StartsWith("Fehler beim Speichern", host.Messages.Last)
+                                           Assert.True(a.cmdSave.Enabled)
+                                           sued.Cells("colName").Value = "Flur Süd"
+                                           a.cmdSave.PerformClick()
                                            a.cmdClose.PerformClick()
                                        End Sub))
             TestHost.Click(pr.picAdd)
+            host.Check()
             Assert.Equal({"Schema erfolgreich angelegt", "Schemaname bereits vorhanden"}, host.Messages.Take(2))
             Assert.StartsWith("Wollen Sie das Schema wirklich löschen?", host.Messages(2))
             Assert.Equal(1, Query(host, "SELECT autoid FROM t_ts_schema WHERE schemaname = 'Flur Süd'").Length)

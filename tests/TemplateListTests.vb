@@ -66,6 +66,11 @@ Public Class TemplateListTests
             ts.cmdAdd.PerformClick()
             Assert.True(File.Exists(Path.Combine(host.TemplateFolder, "Flur.xml")))
             Assert.NotNull(Item(ts, "Flur"))
+            ' an existing name keeps its template and is listed once
+            ts.txtElemName.Text = "Flur"
+            ts.cmdAdd.PerformClick()
+            Assert.Equal("Name ist bereits vorhanden", host.Messages.Last)
+            Assert.Equal(1, ts.lstDoc.Items.Count)
         End Using
     End Sub
 
@@ -118,9 +123,13 @@ Public Class TemplateListTests
             File.Move(Path.Combine(host.TemplateFolder, "Raum.xml"), Path.Combine(root, "Raum.xml"))
             Dim ts = host.Open()
             Item(ts, "Raum").Selected = True
+            Dim columns = ts.dgDokumente.Columns.Count
             ts.cmnuCopyTuerschild.PerformClick()
             Assert.True(File.Exists(Path.Combine(root, "Raum_Copy.xml")))
             Assert.NotNull(Item(ts, "Raum_Copy"))
+            ' the reload keeps one header and the documents' columns
+            Assert.Single(ts.panTop.Controls.OfType(Of TORTERIO.PlugInLib.ucHeader))
+            Assert.Equal(columns, ts.dgDokumente.Columns.Count)
         End Using
     End Sub
 
@@ -147,6 +156,16 @@ Public Class TemplateListTests
             Assert.Equal("geändert", Item(ts, "Eingang").SubItems("BESCHR").Text)
             Assert.Equal(0, Assignments(host, "Tuer"))
             Assert.Equal(1, Assignments(host, "Eingang"))
+            ' renamed and closed by the window's close box: the file moves as well
+            host.Dialogs.Enqueue(Sub(f)
+                                     Dim ed = f.Controls.OfType(Of TSbearbeiten).First()
+                                     ed.trvDoc.SelectedNode = ed.trvDoc.Nodes(0)
+                                     SetProperty(ed.prgObject, "Name", "Haupteingang")
+                                     f.Close()
+                                 End Sub)
+            Item(ts, "Eingang").Selected = True
+            ts.cmdEdit.PerformClick()
+            Assert.Equal({"Haupteingang.xml"}, Directory.GetFiles(host.TemplateFolder).Select(Function(f) Path.GetFileName(f)))
         End Using
     End Sub
 
