@@ -235,17 +235,18 @@ Public Class ExtendedEditorUIType
         ' Without an editor service or a target instance, the value is returned unchanged.
         If Not (service Is Nothing) AndAlso Not (context.Instance Is Nothing) Then
 
-            Dim Form1 As New DummyForm()
+            Using Form1 As New DummyForm()
 
-            ' A value of Nothing opens an empty editor, and a value that is not a String throws
-            ' here.
-            Form1.ExpressionText = CType(value, String)
+                ' A value of Nothing opens an empty editor, and a value that is not a String throws
+                ' here.
+                Form1.ExpressionText = CType(value, String)
 
-            service.ShowDialog(Form1)
+                service.ShowDialog(Form1)
 
-            ' The editor text is returned however the dialog was closed, so closing the window
-            ' also keeps the edits.
-            EditValue = Form1.ExpressionText
+                ' The editor text is returned however the dialog was closed, so closing the window
+                ' also keeps the edits.
+                EditValue = Form1.ExpressionText
+            End Using
 
         Else
             EditValue = value

@@ -45,6 +45,7 @@ Partial Class FSchemaAdd
         Me.dgSchema.AllowUserToDeleteRows = False
         Me.dgSchema.AllowUserToOrderColumns = True
         DataGridViewCellStyle41.BackColor = System.Drawing.Color.FromArgb(CType(CType(253, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(223, Byte), Integer))
+        Me.dgSchema.AlternatingRowsDefaultCellStyle = DataGridViewCellStyle41
         Me.dgSchema.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
@@ -57,6 +58,7 @@ Partial Class FSchemaAdd
         DataGridViewCellStyle42.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle42.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle42.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgSchema.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle42
         Me.dgSchema.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.dgSchema.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colName, Me.colDelete, Me.colAutoid})
         DataGridViewCellStyle43.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
@@ -66,6 +68,7 @@ Partial Class FSchemaAdd
         DataGridViewCellStyle43.SelectionBackColor = System.Drawing.Color.Khaki
         DataGridViewCellStyle43.SelectionForeColor = System.Drawing.SystemColors.ControlText
         DataGridViewCellStyle43.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.dgSchema.DefaultCellStyle = DataGridViewCellStyle43
         Me.dgSchema.EnableHeadersVisualStyles = False
         Me.dgSchema.Location = New System.Drawing.Point(12, 57)
         Me.dgSchema.MultiSelect = False

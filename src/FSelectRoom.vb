@@ -171,7 +171,7 @@ Public Class FSelectRoom
                 End If
             End If
         Catch ex As Exception
-
+            LogHandler.ShowError(GetType(FSelectRoom), "Fehler beim Entfernen der Zuweisung" & vbNewLine & ex.Message, ex)
         End Try
     End Sub
 

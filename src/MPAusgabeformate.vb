@@ -66,19 +66,20 @@ Public Class WPFFontEditor
 
         Dim edSvc As System.Windows.Forms.Design.IWindowsFormsEditorService = CType(provider.GetService(GetType(System.Windows.Forms.Design.IWindowsFormsEditorService)), System.Windows.Forms.Design.IWindowsFormsEditorService)
         If edSvc IsNot Nothing AndAlso context.Instance IsNot Nothing Then
-            Dim frmsel As New TORTERIO.BLL.FWPFFontEditorForm
-            ' An empty or Nothing value opens the dialog with no preset font.
-            If value <> String.Empty Then
-                Dim wpffont As New TORTERIO.BLL.FontInfo
-                wpffont.FontString = CStr(value)
-                frmsel.WPFFont = wpffont
-            End If
+            Using frmsel As New TORTERIO.BLL.FWPFFontEditorForm
+                ' An empty or Nothing value opens the dialog with no preset font.
+                If value <> String.Empty Then
+                    Dim wpffont As New TORTERIO.BLL.FontInfo
+                    wpffont.FontString = CStr(value)
+                    frmsel.WPFFont = wpffont
+                End If
 
-            ' On cancel the incoming text is returned unchanged. The property holds the font
-            ' only as its FontString text.
-            If edSvc.ShowDialog(frmsel) = System.Windows.Forms.DialogResult.OK Then
-                value = frmsel.WPFFont.FontString
-            End If
+                ' On cancel the incoming text is returned unchanged. The property holds the font
+                ' only as its FontString text.
+                If edSvc.ShowDialog(frmsel) = System.Windows.Forms.DialogResult.OK Then
+                    value = frmsel.WPFFont.FontString
+                End If
+            End Using
         End If
 
         Return value

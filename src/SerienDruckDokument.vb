@@ -757,6 +757,7 @@ Public Class SerienDruckDokument
                 Dim PrCol As System.Drawing.Text.PrivateFontCollection = New System.Drawing.Text.PrivateFontCollection
                 PrCol.AddFontFile(fontFile)
                 ret = New Drawing.Font(PrCol.Families(0), ret.Size, ret.Style)
+                m_FontCollection.Add(tElem.Name, ret)
             End If
         End If
         Return ret

@@ -63,7 +63,7 @@ Partial Public Class TSAusgabe
 
 
     ''' <summary>
-    ''' Any exception is swallowed. A failure stops the remaining steps, including registering
+    ''' Any exception is shown. A failure stops the remaining steps, including registering
     ''' FormClosing and loading the printer settings.
     ''' </summary>
     Public Sub LoadInitialData()
@@ -92,7 +92,7 @@ Partial Public Class TSAusgabe
             AddHandler ParentForm.FormClosing, AddressOf Me.ParentFormClosing
             LoadProperties()
         Catch ex As Exception
-
+            LogHandler.ShowError(GetType(TSAusgabe), "Fehler beim Laden der Druckdaten" & vbNewLine & ex.Message, ex)
         End Try
     End Sub
 
@@ -351,7 +351,7 @@ Partial Public Class TSAusgabe
                 m_FloorIdsSQLIn = ObjectKeyProvider.GetFloorIds_FromROOMs_SQLIn()
                 ' Takes the first 6 characters of the first object ID, before the sort below, so
                 ' the ID must have at least 6 characters. A shorter ID throws here and is
-                ' swallowed by the catch, which skips every step after it.
+                ' shown by the catch, which skips every step after it.
                 m_LiegId = m_ObjIds(0).Substring(0, 6)
 
                 ' The scope options are preset only on the first load, so a reload keeps what the
@@ -424,6 +424,7 @@ Partial Public Class TSAusgabe
             End If
 
         Catch ex As Exception
+            LogHandler.ShowError(GetType(TSAusgabe), "Fehler beim Lesen der Zeichnungsdaten" & vbNewLine & ex.Message, ex)
         End Try
 
 

@@ -66,6 +66,7 @@ Partial Public Class TSAusgabe
             Me.colCBVers.DataSource = VDT
             m_datasource.CloseConnection()
         Catch x As System.Exception
+            m_datasource.CloseConnection()
         End Try
     End Sub
 
@@ -124,15 +125,16 @@ Partial Public Class TSAusgabe
             If m_dtRaum Is Nothing Then
                 RefreshRaumDataTable()
             End If
-            Dim myForm As New TSAusgabeEdit(Me.m_datasource, Me.m_dtRaum, Me.m_Doc)
-            myForm.Text = "Daten bearbeiten ..."
-            myForm.Icon = My.Resources.alsavex_24
-            ' This makes the next print take only the rows marked AUSWAHL in the dialog.
-            m_Abfrage = True
-            myForm.ShowDialog(Me)
-            ' The dialog's grid table replaces m_dtRaum. The print buttons follow whether it still
-            ' has rows.
-            m_dtRaum = CType(myForm.dgAusgabe.DataSource, DataTable)
+            Using myForm As New TSAusgabeEdit(Me.m_datasource, Me.m_dtRaum, Me.m_Doc)
+                myForm.Text = "Daten bearbeiten ..."
+                myForm.Icon = My.Resources.alsavex_24
+                ' This makes the next print take only the rows marked AUSWAHL in the dialog.
+                m_Abfrage = True
+                myForm.ShowDialog(Me)
+                ' The dialog's grid table replaces m_dtRaum. The print buttons follow whether it still
+                ' has rows.
+                m_dtRaum = CType(myForm.dgAusgabe.DataSource, DataTable)
+            End Using
 
             If Not m_dtRaum Is Nothing AndAlso m_dtRaum.Rows.Count > 0 Then
                 cmdPreview.Enabled = True

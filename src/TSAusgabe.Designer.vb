@@ -465,6 +465,7 @@ Partial Class TSAusgabe
         Me.dgObjekte.AllowUserToDeleteRows = False
         Me.dgObjekte.AllowUserToResizeRows = False
         DataGridViewCellStyle1.BackColor = System.Drawing.Color.FromArgb(CType(CType(253, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(223, Byte), Integer))
+        Me.dgObjekte.AlternatingRowsDefaultCellStyle = DataGridViewCellStyle1
         Me.dgObjekte.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
@@ -478,6 +479,7 @@ Partial Class TSAusgabe
         DataGridViewCellStyle2.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle2.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle2.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgObjekte.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle2
         Me.dgObjekte.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.dgObjekte.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colLiegID, Me.colObjID, Me.colBez, Me.colCBVers, Me.colFill})
         Me.TableLayoutPanel3.SetColumnSpan(Me.dgObjekte, 3)
@@ -488,6 +490,7 @@ Partial Class TSAusgabe
         DataGridViewCellStyle3.SelectionBackColor = System.Drawing.Color.Khaki
         DataGridViewCellStyle3.SelectionForeColor = System.Drawing.SystemColors.ControlText
         DataGridViewCellStyle3.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.dgObjekte.DefaultCellStyle = DataGridViewCellStyle3
         Me.dgObjekte.EnableHeadersVisualStyles = False
         Me.hlp.SetHelpKeyword(Me.dgObjekte, "tuerdrucken")
         Me.hlp.SetHelpNavigator(Me.dgObjekte, System.Windows.Forms.HelpNavigator.Topic)
@@ -501,6 +504,7 @@ Partial Class TSAusgabe
         DataGridViewCellStyle4.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle4.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle4.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgObjekte.RowHeadersDefaultCellStyle = DataGridViewCellStyle4
         Me.dgObjekte.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.hlp.SetShowHelp(Me.dgObjekte, True)
         Me.dgObjekte.Size = New System.Drawing.Size(680, 72)

@@ -47,6 +47,7 @@ Partial Class TSAusgabeEdit
         'dgAusgabe
         '
         DataGridViewCellStyle1.BackColor = System.Drawing.Color.Cornsilk
+        Me.dgAusgabe.AlternatingRowsDefaultCellStyle = DataGridViewCellStyle1
         Me.dgAusgabe.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
@@ -59,6 +60,7 @@ Partial Class TSAusgabeEdit
         DataGridViewCellStyle2.SelectionBackColor = System.Drawing.Color.FromArgb(CType(CType(252, Byte), Integer), CType(CType(185, Byte), Integer), CType(CType(151, Byte), Integer))
         DataGridViewCellStyle2.SelectionForeColor = System.Drawing.SystemColors.ControlText
         DataGridViewCellStyle2.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgAusgabe.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle2
         Me.dgAusgabe.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.dgAusgabe.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.coldel})
         DataGridViewCellStyle3.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
@@ -68,6 +70,7 @@ Partial Class TSAusgabeEdit
         DataGridViewCellStyle3.SelectionBackColor = System.Drawing.Color.Khaki
         DataGridViewCellStyle3.SelectionForeColor = System.Drawing.SystemColors.ControlText
         DataGridViewCellStyle3.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.dgAusgabe.DefaultCellStyle = DataGridViewCellStyle3
         Me.dgAusgabe.EnableHeadersVisualStyles = False
         Me.dgAusgabe.Location = New System.Drawing.Point(9, 41)
         Me.dgAusgabe.Margin = New System.Windows.Forms.Padding(0)

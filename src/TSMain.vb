@@ -68,7 +68,14 @@ Public Class TSMain : Inherits AbstractPlugInUC
                 Dim files() As String = Directory.GetFiles(m_RootPath, "*.xml")
                 For Each f As String In files
 
-                    Dim doc As SerienDruckDokument = LoadDocument(f)
+                    Dim doc As SerienDruckDokument
+                    ' A file that cannot be read is reported and left out; the other templates still load.
+                    Try
+                        doc = LoadDocument(f)
+                    Catch ex As Exception
+                        LogHandler.ShowError(GetType(TSMain), "Fehler beim Laden von " & Path.GetFileName(f) & vbNewLine & ex.Message, ex)
+                        Continue For
+                    End Try
 
                     Dim temp As String = System.IO.Path.GetFileNameWithoutExtension(f)
                     If temp <> doc.Name Then
@@ -184,6 +191,7 @@ Public Class TSMain : Inherits AbstractPlugInUC
             m_datasource = TORTERIO.XMLStructure.XMLProject.ActiveProject.GetDataSource(My.Settings.DataSource)
         Catch ex As Exception
             'Datenbankserver nicht bekannt! Sie können diese Plugin nicht verwenden.
+            LogHandler.ShowError(GetType(TSMain), "Datenbankserver nicht bekannt! Sie können diese Plugin nicht verwenden." & vbNewLine & ex.Message, ex)
         End Try
     End Sub
     Private Sub RegisterProvider()

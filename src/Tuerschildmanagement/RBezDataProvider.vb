@@ -83,7 +83,7 @@ Namespace Tuerschildmanagement
                     Next
                 End If
             Catch ex As Exception
-
+                TORTERIO.LogHandler.LogError(GetType(RBezDataProvider), "Fehler beim Veröffentlichen der Raumbezeichnungen", ex)
             End Try
         End Function
 
@@ -104,7 +104,7 @@ Namespace Tuerschildmanagement
                     Next
                 End If
             Catch ex As Exception
-
+                TORTERIO.LogHandler.LogError(GetType(RBezDataProvider), "Fehler beim Veröffentlichen der Raumbezeichnungen", ex)
             End Try
         End Function
 
