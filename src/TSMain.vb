@@ -336,9 +336,11 @@ Handles cmdEdit.Click
     End Sub
 
     Private Sub cmdAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
-        If CheckInvalidPathChars(txtElemName.Text) AndAlso File.Exists(Path.Combine(m_RootPath, txtElemName.Text & ".xml")) Then
-            MsgBox("Name ist bereits vorhanden", MsgBoxStyle.Critical)
-        ElseIf CheckInvalidPathChars(txtElemName.Text) Then
+        If CheckInvalidPathChars(txtElemName.Text) Then
+            If File.Exists(Path.Combine(m_RootPath, txtElemName.Text & ".xml")) Then
+                MsgBox("Name ist bereits vorhanden", MsgBoxStyle.Critical)
+                Exit Sub
+            End If
             Dim doc As New SerienDruckDokument
             doc.Name = txtElemName.Text
             Dim lstElem As ListViewItem = Me.lstDoc.Items.Add(doc.Name, doc.Name, "")

@@ -378,7 +378,8 @@ Partial Public Class TSbearbeiten
     ''' A right click selects the node under the mouse, so its context menu acts on that node.
     ''' </summary>
     Private Sub trvDoc_MouseDown(sender As Object, e As MouseEventArgs) Handles trvDoc.MouseDown
-        If e.Button = MouseButtons.Right AndAlso Me.trvDoc.GetNodeAt(e.X, e.Y) IsNot Nothing Then Me.trvDoc.SelectedNode = Me.trvDoc.GetNodeAt(e.X, e.Y)
+        Dim node As TreeNode = Me.trvDoc.GetNodeAt(e.X, e.Y)
+        If e.Button = MouseButtons.Right AndAlso node IsNot Nothing Then Me.trvDoc.SelectedNode = node
     End Sub
 
     Private Sub mnuSaveImageAs_Click(sender As Object, e As EventArgs) Handles mnuSaveImageAs.Click
