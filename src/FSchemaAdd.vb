@@ -83,7 +83,7 @@ Public Class FSchemaAdd
                         ' The template row goes first; if this throws, its assignments remain.
                         m_ds.ExcecuteNonQuery(qry)
                         'löschen in Belegschema
-                        qry = "delete from t_fm_belegflaeche where ber_id=" & 17 & " and beleg_id=" & row.Cells("colAutoid").Value
+                        qry = "delete from t_fm_belegflaeche where ber_id=" & TSMain.BerIDTuerschild & " and beleg_id=" & row.Cells("colAutoid").Value
                         ' Removes assignments only where ber_id is 17 and beleg_id is this
                         ' template's autoid.
                         m_ds.ExcecuteNonQuery(qry)

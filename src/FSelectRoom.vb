@@ -34,12 +34,12 @@ Public Class FSelectRoom
         Try
             ' <WICHTIGER DB EINTRAG ABSICHERN (LÖSCHUNG SEHR RIESKANT!!!)>
             ' T_FM_VERSION-Eintrag Version 1 Türschilder Ba. W. anlegen
-            Dim sql As String = "select id from t_fm_version where ber_id=" & 17 & ""
+            Dim sql As String = "select id from t_fm_version where ber_id=" & TSMain.BerIDTuerschild & ""
             ' The version record for ber_id 17 is created only when no row exists for it. The
             ' later inserts with Vers_id depend on this record.
             If m_ds.RunQuery(sql).Rows.Count = 0 Then
                 Dim m_uM As New InsertUpateManager(m_ds, "T_FM_VERSION")
-                m_uM.AddDataParameter("ber_id", 17)
+                m_uM.AddDataParameter("ber_id", TSMain.BerIDTuerschild)
                 m_uM.AddDataParameter("rkv_id", 999)
                 m_uM.AddDataParameter("rkv_len", 3)
                 m_uM.AddDataParameter("bestand", 0)
@@ -53,7 +53,7 @@ Public Class FSelectRoom
                 m_uM.PerformInsert()
             End If
             ' Hole Version ID
-            sql = "select id from t_fm_version where ber_id=" & 17 & ""
+            sql = "select id from t_fm_version where ber_id=" & TSMain.BerIDTuerschild & ""
             Dim row As DataRow = m_ds.GetFirstRow(sql)
             ' The id is read back in a second query, so it is set both when the record was just
             ' inserted and when it already existed. If anything fails, the error is only logged
@@ -73,7 +73,7 @@ Public Class FSelectRoom
             ' The property is matched on the first six characters of the room ID.
             sql &= " left join t_liegenschaft on left(beleg.rkv_id,6) = t_liegenschaft.liegid" & vbNewLine
             ' Where 
-            sql &= " where ber_id = " & (17) & " And beleg_id = " & m_SchemaID & "" & vbNewLine
+            sql &= " where ber_id = " & TSMain.BerIDTuerschild & " And beleg_id = " & m_SchemaID & "" & vbNewLine
             sql &= " order by beleg.rkv_id,tuersnr"
             Dim dt As DataTable = m_ds.RunQuery(sql)
             dgZuweisung.DataSource = dt
@@ -159,7 +159,7 @@ Public Class FSelectRoom
                 If dgZuweisung.Columns(e.ColumnIndex).Name = "colDelete" Then
 
                     If MsgBox("Wollen Sie den Entrag wirklich entfernen?", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                        Dim sql As String = "delete from t_fm_belegflaeche where ber_id=" & 17 & " and beleg_id=" & m_SchemaID & vbNewLine
+                        Dim sql As String = "delete from t_fm_belegflaeche where ber_id=" & TSMain.BerIDTuerschild & " and beleg_id=" & m_SchemaID & vbNewLine
                         ' Single quotes are doubled so the room ID stays inside the SQL string
                         ' literal.
                         sql &= " and rkv_id ='" & Replace(row.Cells("colRKVID").Value & "", "'", "''") & "'"
@@ -197,10 +197,10 @@ Public Class FSelectRoom
                 If row.Cells(colCheckbox.Name).Value = True Then
                     ' OBJEKT EINTRAGEN
                     Dim sql As String = "select rkv_id from t_fm_belegflaeche where Gewerk_id=49 and vers_id=" & m_versionID & vbNewLine
-                    sql &= " and beleg_id=" & m_SchemaID & " and ber_id=" & 17 & " and Rkv_id='" & Replace(row.Cells("colRKVID1").Value & "", "'", "''") & "'"
+                    sql &= " and beleg_id=" & m_SchemaID & " and ber_id=" & TSMain.BerIDTuerschild & " and Rkv_id='" & Replace(row.Cells("colRKVID1").Value & "", "'", "''") & "'"
                     Dim dt As DataTable = m_ds.RunQuery(sql)
                     Dim uM As New InsertUpateManager(m_ds, "T_FM_BELEGFLAECHE")
-                    uM.AddDataParameter("BER_ID", 17)
+                    uM.AddDataParameter("BER_ID", TSMain.BerIDTuerschild)
                     uM.AddDataParameter("BELEG_ID", m_SchemaID)
                     uM.AddDataParameter("RKV_ID", row.Cells("colRKVID1").Value)
                     uM.AddDataParameter("Gewerk_id", 49)

@@ -44,7 +44,7 @@ Public Class SerienDruckDokument
 
     Private m_Rows As Integer = 1
     Private m_Cols As Integer = 1
-    Private m_SortType As SortTypeEnum = 0
+    Private m_SortType As SortTypeEnum = SortTypeEnum.Vertikal
     Public Enum SortTypeEnum
         Vertikal = 0
         Horizontal = 1
@@ -84,7 +84,7 @@ Public Class SerienDruckDokument
     Private m_FontCollection As New Dictionary(Of String, System.Drawing.Font)
 
     Public Sub New()
-        m_NamesPerRow = 3
+        m_NamesPerRow = NamesPerRowEnum.Namen_3
     End Sub
 
     <DisplayName("Name des Dokuments"), Category("Entwurf")>

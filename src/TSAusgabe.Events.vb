@@ -369,7 +369,7 @@ Partial Public Class TSAusgabe
                 If MsgBox("Wollen Sie das Schema wirklich löschen?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question) = MsgBoxResult.Yes Then
                     ' Dependent rows with ber_id 17 are deleted before the schema row itself.
                     ' Errors are only logged, not shown.
-                    Dim SQLSTR As String = "delete from t_fm_belegflaeche where ber_id=" & 17 & " and beleg_id=" & cbObjekte.SelectedValue
+                    Dim SQLSTR As String = "delete from t_fm_belegflaeche where ber_id=" & TSMain.BerIDTuerschild & " and beleg_id=" & cbObjekte.SelectedValue
                     m_datasource.ExcecuteNonQuery(SQLSTR)
                     SQLSTR = "delete from t_ts_Schema where autoid=" & cbObjekte.SelectedValue
                     m_datasource.ExcecuteNonQuery(SQLSTR)

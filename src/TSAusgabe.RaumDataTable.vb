@@ -44,7 +44,7 @@ Partial Public Class TSAusgabe
             ElseIf optGes.Checked Then
                 SQL = SQL.Replace("@rkvids", "(SELECT AREASEL.RKV_ID FROM T_ITEMS_AREA as AREASEL WHERE Left(AREASEL.RKV_ID,14) IN (" + ObjektIDs + "))")
             ElseIf optSchema.Checked Then
-                SQL = SQL.Replace("@rkvids", "(SELECT RKV_ID FROM T_fm_belegflaeche where ber_id=" & 17 & " and beleg_id=" & cbObjekte.SelectedValue & ")")
+                SQL = SQL.Replace("@rkvids", "(SELECT RKV_ID FROM T_fm_belegflaeche where ber_id=" & TSMain.BerIDTuerschild & " and beleg_id=" & cbObjekte.SelectedValue & ")")
             End If
 
             If optSchema.Checked Then
@@ -52,7 +52,7 @@ Partial Public Class TSAusgabe
 
                 Dim gvers As String = ""
 
-                Dim str As String = "select distinct id,RKV_ID from T_FM_VERSION where BER_ID=1 and Bestand = 1 and RKV_ID in (select distinct left(rkv_id,6) as rkv6 from t_fm_belegflaeche where ber_id=" & 17 & " and beleg_id=" & cbObjekte.SelectedValue & ")"
+                Dim str As String = "select distinct id,RKV_ID from T_FM_VERSION where BER_ID=1 and Bestand = 1 and RKV_ID in (select distinct left(rkv_id,6) as rkv6 from t_fm_belegflaeche where ber_id=" & TSMain.BerIDTuerschild & " and beleg_id=" & cbObjekte.SelectedValue & ")"
 
                 Dim dt As DataTable = m_datasource.RunQuery(str)
 
@@ -84,7 +84,7 @@ Partial Public Class TSAusgabe
 
 
             If optSchema.Checked Then
-                Dim str As String = "select distinct id,RKV_ID from T_FM_VERSION where BER_ID=2 and Bestand = 1 and RKV_ID in (select distinct left(rkv_id,10) as rkv10 from t_fm_belegflaeche where ber_id=" & 17 & " and beleg_id=" & cbObjekte.SelectedValue & ")"
+                Dim str As String = "select distinct id,RKV_ID from T_FM_VERSION where BER_ID=2 and Bestand = 1 and RKV_ID in (select distinct left(rkv_id,10) as rkv10 from t_fm_belegflaeche where ber_id=" & TSMain.BerIDTuerschild & " and beleg_id=" & cbObjekte.SelectedValue & ")"
 
                 Dim dt As DataTable = m_datasource.RunQuery(str)
 
@@ -213,7 +213,7 @@ Partial Public Class TSAusgabe
                         iPersCount = 0
                     End If
 
-                    If NamesPerRow = 3 AndAlso iPersCount / NamesPerRow > 1 Then
+                    If NamesPerRow = SerienDruckDokument.NamesPerRowEnum.Namen_3 AndAlso iPersCount / NamesPerRow > 1 Then
                         Select Case iPersCount Mod NamesPerRow
                             Case 0, 2
                                 NamesInRow = NamesPerRow
@@ -359,9 +359,9 @@ Partial Public Class TSAusgabe
                     dr.Item("BTTEXT") = If(dr2.Item("BTTEXT").ToString, "")
 
 
-                    If NamesPerRow <= 3 Then
+                    If NamesPerRow <= SerienDruckDokument.NamesPerRowEnum.Namen_3 Then
                         DefaultNameFieldDeploy(NamesInRow, dr, dr2, iPersCount, dt2, RaumZeile)
-                    ElseIf NamesPerRow = 9999 Then
+                    ElseIf NamesPerRow = SerienDruckDokument.NamesPerRowEnum.Namen_Alle Then
                         Dim ident As String = ""
                         Dim identcrlf As String = ""
                         Dim PersonenCrLfNachnameVorname As String = ""
