@@ -235,17 +235,17 @@ Public Class ExtendedEditorUIType
         ' Without an editor service or a target instance, the value is returned unchanged.
         If Not (service Is Nothing) AndAlso Not (context.Instance Is Nothing) Then
 
-            Using Form1 As New DummyForm()
+            Using editorForm As New ExpressionEditorForm()
 
                 ' A value of Nothing opens an empty editor, and a value that is not a String throws
                 ' here.
-                Form1.ExpressionText = CType(value, String)
+                editorForm.ExpressionText = CType(value, String)
 
-                service.ShowDialog(Form1)
+                service.ShowDialog(editorForm)
 
                 ' The editor text is returned however the dialog was closed, so closing the window
                 ' also keeps the edits.
-                EditValue = Form1.ExpressionText
+                EditValue = editorForm.ExpressionText
             End Using
 
         Else
@@ -253,7 +253,7 @@ Public Class ExtendedEditorUIType
         End If
     End Function
 
-    Private Class DummyForm
+    Private Class ExpressionEditorForm
         Inherits Form
 
         Private m_Editor As New FastColoredTextBoxNS.FastColoredTextBox()

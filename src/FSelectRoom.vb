@@ -13,7 +13,7 @@ Public Class FSelectRoom
     Private m_pluginManager As PlugInManager
     Private m_Result As ISearchResultList
 
-    Public Sub New(ByVal ds As TORTERIODataSource, ByVal SchemaID As Integer, ByVal plugingManager As PlugInManager, ByVal SchemaName As String)
+    Public Sub New(ByVal ds As TORTERIODataSource, ByVal SchemaID As Integer, ByVal pluginManager As PlugInManager, ByVal SchemaName As String)
 
         ' Dieser Aufruf ist für den Designer erforderlich.
         InitializeComponent()
@@ -24,7 +24,7 @@ Public Class FSelectRoom
         m_ds = ds
         m_SchemaID = SchemaID
         lbUeberschrift.Text = "Raumauswahl zum Schema " & SchemaName
-        m_pluginManager = plugingManager
+        m_pluginManager = pluginManager
         ' This must run before any save, because cmdSave_Click writes m_versionID into every new
         ' assignment.
         DBEintragVorhanden()
@@ -38,19 +38,19 @@ Public Class FSelectRoom
             ' The version record for ber_id 17 is created only when no row exists for it. The
             ' later inserts with Vers_id depend on this record.
             If m_ds.RunQuery(sql).Rows.Count = 0 Then
-                Dim m_uM As New InsertUpateManager(m_ds, "T_FM_VERSION")
-                m_uM.AddDataParameter("ber_id", TSMain.BerIDTuerschild)
-                m_uM.AddDataParameter("rkv_id", 999)
-                m_uM.AddDataParameter("rkv_len", 3)
-                m_uM.AddDataParameter("bestand", 0)
-                m_uM.AddDataParameter("version", 1)
-                m_uM.AddDataParameter("name", "Version 1")
-                m_uM.AddDataParameter("cruid", DRARALIOSecurityProvider.CurrentUser.ID)
-                m_uM.AddDataParameter("crdat", Now)
-                m_uM.AddDataParameter("chuid", DRARALIOSecurityProvider.CurrentUser.ID)
-                m_uM.AddDataParameter("chdat", Now)
+                Dim uM As New InsertUpateManager(m_ds, "T_FM_VERSION")
+                uM.AddDataParameter("ber_id", TSMain.BerIDTuerschild)
+                uM.AddDataParameter("rkv_id", 999)
+                uM.AddDataParameter("rkv_len", 3)
+                uM.AddDataParameter("bestand", 0)
+                uM.AddDataParameter("version", 1)
+                uM.AddDataParameter("name", "Version 1")
+                uM.AddDataParameter("cruid", DRARALIOSecurityProvider.CurrentUser.ID)
+                uM.AddDataParameter("crdat", Now)
+                uM.AddDataParameter("chuid", DRARALIOSecurityProvider.CurrentUser.ID)
+                uM.AddDataParameter("chdat", Now)
 
-                m_uM.PerformInsert()
+                uM.PerformInsert()
             End If
             ' Hole Version ID
             sql = "select id from t_fm_version where ber_id=" & TSMain.BerIDTuerschild & ""

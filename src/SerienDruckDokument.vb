@@ -454,9 +454,9 @@ Public Class SerienDruckDokument
 
                         'Alphabetische Sortierung diverser Elementtypen, besonders auch Gruppen
 
-                        Dim m_ElementsSorted As List(Of SerienDruckElement) = m_Elements.Values.OrderBy(Function(e) e.NameSort).ToList()
+                        Dim sortedElements As List(Of SerienDruckElement) = m_Elements.Values.OrderBy(Function(e) e.NameSort).ToList()
 
-                        For Each Elem As SerienDruckElement In m_ElementsSorted
+                        For Each Elem As SerienDruckElement In sortedElements
 
                             If CheckVisible(Elem, dt.Rows(i)) Then
                                 Dim xPos, yPos As Single
@@ -931,8 +931,8 @@ Public Class SerienDruckDokument
                         ' the template needs "@name@". Each value is trimmed, and DBNull
                         ' yields an empty string.
                         If tText.Contains("@" & col.ColumnName.ToLower & "@") Then
-                            Dim tX = If(dr(col.ColumnName).ToString, "").Trim
-                            tText = tText.Replace("@" & col.ColumnName.ToLower & "@", tX)
+                            Dim value = If(dr(col.ColumnName).ToString, "").Trim
+                            tText = tText.Replace("@" & col.ColumnName.ToLower & "@", value)
                         End If
                     Next
 

@@ -220,7 +220,7 @@ Partial Public Class TSAusgabe
         If optSchema.Checked Then
             ' Schema mode disables the version and scope controls and shows the schema add, edit
             ' and delete icons.
-            AkivSchalten(False)
+            AktivSchalten(False)
             m_dtRaum = Nothing
             cbObjekte.Enabled = True
             cmdQueryData.Enabled = True
@@ -237,32 +237,32 @@ Partial Public Class TSAusgabe
 
     Private Sub optSel_CheckedChanged(sender As Object, e As EventArgs) Handles optSel.CheckedChanged
         If optSel.Checked Then
-            AkivSchalten(True)
+            AktivSchalten(True)
         End If
         Label1Text()
     End Sub
 
     Private Sub optLieg_CheckedChanged(sender As Object, e As EventArgs) Handles optLieg.CheckedChanged
         If optLieg.Checked Then
-            AkivSchalten(True)
+            AktivSchalten(True)
         End If
         Label1Text()
     End Sub
 
     Private Sub optObj_CheckedChanged(sender As Object, e As EventArgs) Handles optObj.CheckedChanged
         If optObj.Checked Then
-            AkivSchalten(True)
+            AktivSchalten(True)
         End If
         Label1Text()
     End Sub
 
     Private Sub optGes_CheckedChanged(sender As Object, e As EventArgs) Handles optGes.CheckedChanged
         If optGes.Checked Then
-            AkivSchalten(True)
+            AktivSchalten(True)
         End If
         Label1Text()
     End Sub
-    Private Sub AkivSchalten(Status As Boolean)
+    Private Sub AktivSchalten(Status As Boolean)
         Try
             Me.radGrobBestand.Enabled = Status
             Me.radGrobPlan.Enabled = Status
@@ -310,15 +310,15 @@ Partial Public Class TSAusgabe
         Try
             ' The query returns the schema list used when a schema is picked instead of objects.
             Dim SQLSTR As String = "select distinct schemaname as schemaname,autoid from t_ts_schema order by schemaname"
-            Dim DS As DataTable = m_datasource.RunQuery(SQLSTR)
-            Dim newRow As DataRow = DS.NewRow
+            Dim dt As DataTable = m_datasource.RunQuery(SQLSTR)
+            Dim newRow As DataRow = dt.NewRow
             ' The placeholder row has autoid -1. Edit and delete treat -1 as "no schema chosen".
             newRow("schemaname") = "Bitte wählen"
             newRow("autoid") = -1
-            DS.Rows.InsertAt(newRow, 0)
+            dt.Rows.InsertAt(newRow, 0)
             cbObjekte.DisplayMember = "schemaname"
             cbObjekte.ValueMember = "autoid"
-            cbObjekte.DataSource = DS
+            cbObjekte.DataSource = dt
         Catch x As System.Exception
         End Try
     End Sub

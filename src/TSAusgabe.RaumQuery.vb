@@ -263,7 +263,7 @@ Partial Public Class TSAusgabe
     Private Function GroupUAbts(ByVal dt As DataTable, ByVal tRowIndex As Integer, ByVal PersCnt As Integer) As String
         Try
             Dim s As String = String.Empty
-            Dim attributeStringBuilder As New Specialized.StringDictionary
+            Dim distinctValues As New Specialized.StringDictionary
 
             For i As Integer = 0 To PersCnt - 1
                 If tRowIndex + i < dt.Rows.Count Then
@@ -271,15 +271,15 @@ Partial Public Class TSAusgabe
                     If A <> String.Empty Then
                         ' StringDictionary keys are case-insensitive, so "IT" and "it" count once,
                         ' and the spelling seen first is kept.
-                        If Not attributeStringBuilder.ContainsKey(A) Then
-                            attributeStringBuilder.Add(A, A)
+                        If Not distinctValues.ContainsKey(A) Then
+                            distinctValues.Add(A, A)
                         End If
                     End If
                 End If
             Next
             ' StringDictionary does not keep insertion order, so the joined names can come out in
             ' a different order than the rows.
-            For Each str As String In attributeStringBuilder.Values
+            For Each str As String In distinctValues.Values
                 s &= str & ", "
             Next
             ' Strips the final ", ". A last value that itself ends in commas loses them too: a
@@ -300,19 +300,19 @@ Partial Public Class TSAusgabe
     Private Sub GroupSplitBemerkung(ByVal dt As DataTable, ByVal tRowIndex As Integer, ByVal PersCnt As Integer, ByVal drRaum As DataRow)
         Try
             Dim s As String = String.Empty
-            Dim attributeStringBuilder As New Specialized.StringDictionary
+            Dim distinctValues As New Specialized.StringDictionary
 
             For i As Integer = 0 To PersCnt - 1
                 If tRowIndex + i < dt.Rows.Count Then
                     Dim A As String = Trim(dt.Rows(tRowIndex + i)("BEMERKUNG").ToString())
                     If A <> String.Empty Then
-                        If Not attributeStringBuilder.ContainsKey(A) Then
-                            attributeStringBuilder.Add(A, A)
+                        If Not distinctValues.ContainsKey(A) Then
+                            distinctValues.Add(A, A)
                         End If
                     End If
                 End If
             Next
-            For Each str As String In attributeStringBuilder.Values
+            For Each str As String In distinctValues.Values
                 s &= str & ";"
             Next
             s = s.TrimEnd(" ").TrimEnd(";")

@@ -57,12 +57,12 @@ Public Class TSAusgabeEdit
                     dgAusgabe.Columns.Add(txcol)
 
                 Else
-                    Dim btncol As New DataGridViewImageColumn()
-                    btncol.Name = col.ColumnName
-                    btncol.Width = 100
-                    btncol.FillWeight = 50
-                    btncol.DataPropertyName = col.Caption
-                    dgAusgabe.Columns.Add(btncol)
+                    Dim imgcol As New DataGridViewImageColumn()
+                    imgcol.Name = col.ColumnName
+                    imgcol.Width = 100
+                    imgcol.FillWeight = 50
+                    imgcol.DataPropertyName = col.Caption
+                    dgAusgabe.Columns.Add(imgcol)
 
                 End If
             Next

@@ -43,10 +43,10 @@ Public Class TSMain : Inherits AbstractPlugInUC
         m_secPolicy = TORTERIO.BLL.DRARALIO.DRARALIOSecurityProvider.GetInheritedSecPolicy(TSMain.ProvidedName)
         hlp.InitializeHelpNamespaceFromType(GetType(TSMain))
         ' Add any initialization after the InitializeComponent() call.
-        Dim xpd As String = TORTERIO.PropertyService.Get(Of String)("RKVView.SeriesPrint.RootPath", "")
-        If xpd <> String.Empty Then
-            If IO.Directory.Exists(xpd) Then
-                m_RootPath = xpd
+        Dim rootPath As String = TORTERIO.PropertyService.Get(Of String)("RKVView.SeriesPrint.RootPath", "")
+        If rootPath <> String.Empty Then
+            If IO.Directory.Exists(rootPath) Then
+                m_RootPath = rootPath
             Else
                 m_RootPath = IO.Path.Combine(AppDataPath, "Seriesprint")
             End If
@@ -897,9 +897,9 @@ CType(formatter.Deserialize(_stream), Dictionary(Of String, EResBase))
                 e.UpdatedData = e.Data.Copy
                 If e.UpdatedData.Columns.Contains("TuerIDQR") Then e.UpdatedData.Columns.Remove("TuerIDQR")
                 e.UpdatedData.Columns.Add("TuerIDQR", GetType(Byte()))
-                For Each ntfr As DataRow In e.UpdatedData.Rows
-                    If ntfr("TUER_ID").ToString <> "" Then
-                        Dim Bitmap As System.Drawing.Bitmap = CType(TORTERIO.QRCode.QRCode.GetQRCode(CStr(ntfr!TUER_ID), 220, 0), System.Drawing.Bitmap)
+                For Each dr As DataRow In e.UpdatedData.Rows
+                    If dr("TUER_ID").ToString <> "" Then
+                        Dim Bitmap As System.Drawing.Bitmap = CType(TORTERIO.QRCode.QRCode.GetQRCode(CStr(dr!TUER_ID), 220, 0), System.Drawing.Bitmap)
                         Dim _Bitmap As System.Drawing.Bitmap = Bitmap.Clone(New Rectangle(0, 0, Bitmap.Width, Bitmap.Height), System.Drawing.Imaging.PixelFormat.Format1bppIndexed)
                         Bitmap.Dispose()
                         Dim Stream As New MemoryStream
@@ -908,7 +908,7 @@ CType(formatter.Deserialize(_stream), Dictionary(Of String, EResBase))
                         Stream.Position = 0
                         Stream.Read(b_array, 0, b_array.Length)
                         Stream.Dispose()
-                        ntfr!TuerIDQR = b_array
+                        dr!TuerIDQR = b_array
                         _Bitmap.Dispose()
                     End If
                 Next

@@ -58,7 +58,7 @@ Partial Public Class TSbearbeiten
     ''' <summary>
     ''' Lade Methode für die Form
     ''' </summary>
-    Private Sub TSMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub TSbearbeiten_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' Zuerst werden die Namen der Elemente aufgelistet
         Dim AllNames As String() = [Enum].GetNames(GetType(SeriesPrintElementTypeEnum))
@@ -261,7 +261,7 @@ Partial Public Class TSbearbeiten
     ''' <summary>
     ''' Überprüft ob schon ein Pfad mit diesem Name besteht (bzw. umbenannt wurde)
     ''' </summary>
-    Private Sub button_back(sender As Object, e As EventArgs) Handles cmdClose.Click
+    Private Sub cmdClose_Click(sender As Object, e As EventArgs) Handles cmdClose.Click
         ' Name_alt holds the name from construction, and comparing the two paths detects a rename.
         ' Example: Name_alt "Tuer" and Name "Raum" move Seriesprint\Tuer.xml to
         ' Seriesprint\Raum.xml.
@@ -384,25 +384,25 @@ Partial Public Class TSbearbeiten
 
     Private Sub mnuSaveImageAs_Click(sender As Object, e As EventArgs) Handles mnuSaveImageAs.Click
 
-        Dim node As SerienDruckElement = Nothing
+        Dim imageElement As SerienDruckElement = Nothing
         If Me.trvDoc.SelectedNode IsNot Nothing AndAlso Me.trvDoc.SelectedNode.Tag IsNot Nothing Then
             Dim item As SerienDruckElement = DirectCast(Me.trvDoc.SelectedNode.Tag, SerienDruckElement)
             ' Only image fields that hold an image can be saved. Anything else gets the message
             ' below.
             If item.ElementType = SeriesPrintElementTypeEnum.Bild AndAlso item.Image IsNot Nothing Then
-                node = item
+                imageElement = item
             End If
         End If
 
-        If node IsNot Nothing Then
+        If imageElement IsNot Nothing Then
             Dim dlg As New SaveFileDialog
             dlg.Filter = "PNG|*.png"
-            dlg.FileName = node.Name
+            dlg.FileName = imageElement.Name
 
 
             If dlg.ShowDialog = DialogResult.OK Then
                 ' The image is always written as PNG, whatever extension is typed.
-                node.Image.Save(dlg.FileName, System.Drawing.Imaging.ImageFormat.Png)
+                imageElement.Image.Save(dlg.FileName, System.Drawing.Imaging.ImageFormat.Png)
             End If
         Else
             MsgBox("Bild kann nicht gespeichert werden.", MsgBoxStyle.Exclamation, "Bild speichern...")

@@ -163,7 +163,7 @@ Namespace Tuerschildmanagement
                 Return True
             End Get
         End Property
-        Public ReadOnly Property SupportsPulishAll As Boolean Implements TORTERIO.XMLStructure.IElementsDataProvider.SupportsPublishAll
+        Public ReadOnly Property SupportsPublishAll As Boolean Implements TORTERIO.XMLStructure.IElementsDataProvider.SupportsPublishAll
             Get
                 Return True
             End Get
