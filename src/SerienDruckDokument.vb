@@ -446,7 +446,7 @@ Public Class SerienDruckDokument
                                     Dim h As Single = geoElem.RgnSize.Height / m_ScaleY
                                     g.FillRectangle(New System.Drawing.SolidBrush(geoElem.RgnFillColor), x, y, w, h)
                                     If geoElem.RgnBorderWidth > 0 Then
-                                        g.DrawRectangle(New Pen(geoElem.RgnBorderColor, CSng(geoElem.RgnBorderWidth)), x, y, w, h)
+                                        g.DrawRectangle(New Pen(geoElem.RgnBorderColor, geoElem.RgnBorderWidth), x, y, w, h)
                                     End If
                                 End If
                             End If
@@ -478,11 +478,11 @@ Public Class SerienDruckDokument
                                     If text <> String.Empty Then
                                         If Elem.GrossKleinBuchstaben <> GrossKleinBuchstaben.Normal Then
                                             If Elem.GrossKleinBuchstaben = GrossKleinBuchstaben.ALLES_GROSS Then
-                                                text = text.ToString.ToUpper
+                                                text = text.ToUpper
                                             ElseIf Elem.GrossKleinBuchstaben = GrossKleinBuchstaben.alles_klein Then
-                                                text = text.ToString.ToLower
+                                                text = text.ToLower
                                             ElseIf Elem.GrossKleinBuchstaben = GrossKleinBuchstaben.Anfang_gross_rest_klein Then
-                                                text = text.ToString.ToLower
+                                                text = text.ToLower
                                                 ' The whole text is lowered first, so "DR. MÜLLER"
                                                 ' becomes "Dr. müller". The text is known to be
                                                 ' non-empty here.
@@ -821,11 +821,11 @@ Public Class SerienDruckDokument
                 ' element would print it.
                 If tElem.GrossKleinBuchstaben <> GrossKleinBuchstaben.Normal Then
                     If tElem.GrossKleinBuchstaben = GrossKleinBuchstaben.ALLES_GROSS Then
-                        depText = depText.ToString.ToUpper
+                        depText = depText.ToUpper
                     ElseIf tElem.GrossKleinBuchstaben = GrossKleinBuchstaben.alles_klein Then
-                        depText = depText.ToString.ToLower
+                        depText = depText.ToLower
                     ElseIf tElem.GrossKleinBuchstaben = GrossKleinBuchstaben.Anfang_gross_rest_klein AndAlso depText <> String.Empty Then
-                        depText = depText.ToString.ToLower
+                        depText = depText.ToLower
                         depText = depText(0).ToString.ToUpper & depText.Substring(1)
                     End If
                 End If
@@ -872,16 +872,12 @@ Public Class SerienDruckDokument
     ''' </summary>
     Public Shared Function MeasureString(ByVal text As String, ByVal g As System.Drawing.Graphics, ByVal font As System.Drawing.Font) As System.Drawing.Size
         Dim sz As System.Drawing.Size
-        Dim retVal As Boolean
         Dim hr As IntPtr
         Dim hf As IntPtr
         Dim hdcSave As IntPtr
-        Dim retSize As System.Drawing.Size
 
         Try
             If text <> String.Empty Then
-                retSize = System.Drawing.Size.Empty
-
                 ' Get device context.
                 hr = g.GetHdc()
 
@@ -892,7 +888,7 @@ Public Class SerienDruckDokument
                 hdcSave = New IntPtr(SelectObject(hr, hf))
 
                 ' The length counts UTF-16 code units, as the API expects.
-                retVal = GetTextExtentPoint32(hr, text, text.Length, sz)
+                GetTextExtentPoint32(hr, text, text.Length, sz)
 
                 ' Re-select saved device context.
                 DeleteObject(New IntPtr(SelectObject(hr, hdcSave)))
@@ -978,7 +974,6 @@ Public Class SerienDruckDokument
                 If Group.GroupAlignment = GroupAlignmentEnum.Vertikal Then
                     Dim lsElemsAffectedByGroupEmpty As New List(Of SerienDruckElement)
                     lsElemsAffectedByGroup.Sort(AddressOf CmpElements)
-                    Dim hgt As Single = lsElemsAffectedByGroup(1).YPos - lsElemsAffectedByGroup(0).YPos
                     For Each Elem As SerienDruckElement In lsElemsAffectedByGroup
                         ' A member counts as empty when its evaluated text is blank after
                         ' trimming.

@@ -42,7 +42,7 @@ Public Class SerienDruckScriptExtender
         Try
             ' A missing row, table or column gives an empty string rather than an error.
             If m_DataRow IsNot Nothing AndAlso m_DataRow.Table IsNot Nothing AndAlso m_DataRow.Table.Columns.Contains(ColumnName) Then
-                Return CStr(m_DataRow(ColumnName) & "")
+                Return m_DataRow(ColumnName) & ""
             Else
                 Return ""
             End If

@@ -266,8 +266,7 @@ Partial Public Class TSAusgabe
 
 
     Private Sub FillTitel(ByVal drDest As DataRow, ByVal drSrc As DataRow, ByVal indexTitel As Integer)
-        Dim titleCols() As String = TITEL_COLS
-        For Each tCol As String In titleCols
+        For Each tCol As String In TITEL_COLS
             drDest.Item(tCol & "_" & CStr(indexTitel)) = drSrc.Item(tCol).ToString & ""
         Next
     End Sub
@@ -330,8 +329,8 @@ Partial Public Class TSAusgabe
         'Alphanueberschriften stehen am Schluss (alphanum. NULL-Werte)
         Dim tit As String
         Dim MaxLen As Integer = 15 ' ist das Maximum des Raumkommentar
-        Dim MaxZ As String = New String(Chr(Asc("Z")), MaxLen)
-        Dim MaxDollar As String = New String(Chr(Asc("$")), MaxLen)
+        Dim MaxZ As String = New String("Z"c, MaxLen)
+        Dim MaxDollar As String = New String("$"c, MaxLen)
         Dim TSNR2 As String = String.Empty
 
         ' An empty number gets fifteen "Z" characters, which sorts after every padded key and
@@ -412,8 +411,6 @@ Partial Public Class TSAusgabe
             MsgBox("Der ausgewählte Filter ergab keine Daten, Vorschau kann nicht angezeigt werden!", MsgBoxStyle.Exclamation, "")
             Exit Sub
         End If
-        Dim pgCount As Double = m_dtRaum.Rows.Count / (m_Doc.Rows * m_Doc.Cols)
-
         ' The flag is set before ShowDialog, because the dialog starts rendering pages as soon as
         ' it opens.
         m_PrintPreview = True

@@ -904,7 +904,7 @@ CType(formatter.Deserialize(_stream), Dictionary(Of String, EResBase))
                         Bitmap.Dispose()
                         Dim Stream As New MemoryStream
                         _Bitmap.Save(Stream, System.Drawing.Imaging.ImageFormat.Bmp)
-                        Dim b_array As Byte() = New Byte(CInt(Stream.Length) + 1 - 1) {}
+                        Dim b_array As Byte() = New Byte(CInt(Stream.Length)) {}
                         Stream.Position = 0
                         Stream.Read(b_array, 0, b_array.Length)
                         Stream.Dispose()

@@ -212,11 +212,7 @@ Partial Public Class TSbearbeiten
     Private Sub trvDoc_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles trvDoc.AfterSelect
         'Object in Property Grid anzeigen.
         ' Da keinen Nodes kennen entweder Dok, Grups oder Element
-        If TypeOf e.Node.Tag Is SerienDruckGruppe Then
-            prgObject.SelectedObject = CType(e.Node.Tag, SerienDruckGruppe)
-        Else
-            prgObject.SelectedObject = e.Node.Tag
-        End If
+        prgObject.SelectedObject = e.Node.Tag
         ' Den Namen verändern zuteilen
         Me.txtElemName.Tag = e.Node.Text.ToString
         ' Only leaf nodes, the fields, can be deleted or cleared. The root is excluded whenever
